@@ -1,0 +1,56 @@
+Partial Class WS_Main
+    Inherits Telerik.WinControls.UI.RadForm
+
+    Friend WithEvents txtDatadir As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents cmbCategorie As Telerik.WinControls.UI.RadDropDownList
+    Friend WithEvents cmbDatum As Telerik.WinControls.UI.RadDropDownList
+    Friend WithEvents cmbToernooi As Telerik.WinControls.UI.RadDropDownList
+    Friend WithEvents Button4 As Telerik.WinControls.UI.RadButton
+    Friend WithEvents cmdApply As Telerik.WinControls.UI.RadButton
+    Friend WithEvents Label4 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents Label2 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents Label1 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents lblHeader As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents Label3 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents btnClear As Telerik.WinControls.UI.RadButton
+    Friend WithEvents ToggleData As Telerik.WinControls.UI.RadToggleSwitch
+    Public WithEvents txtCommunication As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents cmdClear As Telerik.WinControls.UI.RadButton
+    Friend WithEvents RadPageView1 As Telerik.WinControls.UI.RadPageView
+    Friend WithEvents pageTournament As Telerik.WinControls.UI.RadPageViewPage
+    Friend WithEvents pageSetup As Telerik.WinControls.UI.RadPageViewPage
+    Friend WithEvents txtRTDSPort2 As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents txtRTDSPort1 As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents RadLabel4 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents RadLabel5 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents RadLabel3 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents txtRTDSURL2 As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents RadLabel2 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents txtRTDSURL1 As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents RadLabel6 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents txtExternalPort As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents RadLabel7 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents RadLabel8 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents txtExternalURL As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents pageCommunication As Telerik.WinControls.UI.RadPageViewPage
+    Friend WithEvents txtPort As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents RadLabel1 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents cmdStartComm As Telerik.WinControls.UI.RadButton
+    Friend WithEvents txtTaekoPlanPort As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents RadLabel9 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents RadLabel10 As Telerik.WinControls.UI.RadLabel
+    Friend WithEvents txtTaekoPlanURL As Telerik.WinControls.UI.RadTextBox
+    Friend WithEvents cmdScoreboard As Telerik.WinControls.UI.RadButton
+    Friend WithEvents PictureBox4 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents txtNumberOfFights As Telerik.WinControls.UI.RadSpinEditor
+    Friend WithEvents TelerikMetroTheme1 As Telerik.WinControls.Themes.TelerikMetroTheme
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents cmbCategoryName As Telerik.WinControls.UI.RadDropDownList
+    Friend WithEvents RadLabel11 As Telerik.WinControls.UI.RadLabel
+End Class
