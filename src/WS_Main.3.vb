@@ -95,7 +95,6 @@ Partial Public Class WS_Main
         Dim ind As Integer
         Dim MyName As String = System.Net.Dns.GetHostName()
 
-        Dim Lip As String = System.Net.Dns.GetHostEntry(MyName).AddressList(1).ToString()
         Dim DaedoLocalIP As String = ""
 
         cboIPAddress.Items.Clear()

@@ -62,7 +62,7 @@ Module modGetMatches
 
 		Try
 			If filters.Count <> 0 Then
-				For Each filter In filters
+				For Each filter As String In filters
 					' Brackets, their URL-encoded forms and the word "filter" are stripped and the
 					' text is lowercased before splitting, e.g. "filter[mat]=3" becomes ("mat",
 					' "3").

@@ -67,7 +67,7 @@ Module modGetMatchresult
             'get filters
             If filters.Count <> 0 Then
 
-                For Each filter In filters
+                For Each filter As String In filters
                     ' maat, event, phase
                     Dim words As String() = Split(LCase(Replace(Replace(Replace(Replace(Replace(filter, "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", "")), "=")
                     If words(0) = "mat" Then
