@@ -44,11 +44,12 @@ Public Class ProgramFixture
     End Sub
 
     ''' <summary>
-    ''' Apply with the sample folder, then the sample tournament, day 1 and group 1, as a user
+    ''' On the Tournament page, Apply with the sample folder, then the sample tournament, day 1 and group 1, as a user
     ''' chooses them: tests that change the selection call this again to leave it as it was.
     ''' </summary>
     Public Sub OpenSample()
         Ui(Sub()
+               Main.RadPageView1.SelectedPage = Main.pageTournament
                Main.txtDatadir.Text = DataDir
                Main.cmdApply.PerformClick()
                Main.cmbToernooi.SelectedIndex = 0
@@ -78,6 +79,30 @@ Public Class ProgramFixture
             If Date.Now > until Then Return Nothing
             Thread.Sleep(50)
         Loop
+    End Function
+
+    ''' <summary>
+    ''' Waits for the message box the program shows on its UI thread, closes it and returns the
+    ''' texts it holds.
+    ''' </summary>
+    Public Function CloseMessageBox() As String
+        Dim box = WaitFor(Function() OpenWindows().FirstOrDefault(Function(f) f.GetType.Name.Contains("MessageBox")))
+        Dim texts = box.GetType.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).
+            Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(box)))
+        box.Invoke(Sub() box.Close())
+        Return String.Join(vbLf, texts)
+    End Function
+
+    ''' <summary>
+    ''' Every form that has a window, message boxes included (Mono leaves them out of OpenForms):
+    ''' read from the window table of Mono's X11 driver.
+    ''' </summary>
+    Private Shared Function OpenWindows() As List(Of Form)
+        Dim hwndType = GetType(Form).Assembly.GetType("System.Windows.Forms.Hwnd")
+        Dim table = CType(hwndType.GetField("windows", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Collections.IDictionary)
+        SyncLock table
+            Return table.Values.Cast(Of Object).Select(Function(h) Control.FromHandle(CType(hwndType.GetProperty("Handle").GetValue(h), IntPtr))).OfType(Of Form).ToList()
+        End SyncLock
     End Function
 
     Public Function HttpGet(path As String, Optional port As Integer = 0) As String
