@@ -246,7 +246,7 @@ Module modFuncties
                 If NumericIfZero <> 0 Then Return NumericIfZero Else Return 0
             End If
         Else
-            If Expectedvalue = "S" And StringIfEmpty <> "" And inputdata = "" Then
+            If Expectedvalue = "S" AndAlso StringIfEmpty <> "" AndAlso inputdata = "" Then
                 Return StringIfEmpty
             Else
                 Return inputdata

@@ -97,11 +97,8 @@ Module modGetCompetitor
                     .organization = New cls_JSON_Relationship.JSON_Competitor_Organization_Relationship With {
                     .data = New cls_JSON_Organization.JSON_OrganizationData With {.type = "organizations", .id = "ORG_" & compid}}}
 
-                ' This replaces the object built just above, so only the event relationship is
-                ' emitted.
-                jsonAtt.relationships = New cls_JSON_Relationships.JSON_Competitor_Relationships With {
-                    .[event] = New cls_JSON_Relationship.JSON_Competitor_Event_Relationship With {
-                    .data = New cls_JSON_Event.JSON_EventData With {.type = "events", .id = CStr(dbRead.Item("onderdeel_1"))}}}
+                jsonAtt.relationships.[event] = New cls_JSON_Relationship.JSON_Competitor_Event_Relationship With {
+                    .data = New cls_JSON_Event.JSON_EventData With {.type = "events", .id = CStr(dbRead.Item("onderdeel_1"))}}
 
                 Dim InclOrg As New List(Of Object) From {
                     New cls_JSON_Organization.JSON_Organization With {.type = "organizations", .id = "ORG_" & compid, .attributes = GetOrganizationAttributes("ORG_" & addinfo.ToString, "ATHLETE")},

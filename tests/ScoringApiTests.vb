@@ -1,0 +1,129 @@
+Imports Newtonsoft.Json.Linq
+
+''' <summary>
+''' The GET requests of the scoring-system server, over HTTP as Start sets it up, answered from the
+''' sample tournament (day 1, category group 1).
+''' </summary>
+<Collection("Program")>
+Public Class ScoringApiTests
+    Private ReadOnly F As ProgramFixture
+
+    Public Sub New(fixture As ProgramFixture)
+        F = fixture
+    End Sub
+
+    ''' <summary>The JSON part of an answer, which ends in a line "200 Ok".</summary>
+    Private Function Json(path As String) As JObject
+        Dim answer = F.HttpGet(path)
+        Assert.EndsWith(vbCrLf & "200 Ok", answer)
+        Return JObject.Parse(answer.Substring(0, answer.Length - 8))
+    End Function
+
+    Private Shared Function Ids(items As JToken) As String()
+        Return items.Select(Function(i) CStr(i("id"))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub StatusHelpEventNameAndAnUnknownPath()
+        Assert.Equal("200 Ok", F.HttpGet("/status"))
+        Assert.Equal(APIText, F.HttpGet("/help"))
+        Assert.Equal("Amsterdam Taekwondo Open 2026" & vbCrLf & "200 Ok", F.HttpGet("/eventname"))
+        Dim unknown = F.HttpGet("/rankings")
+        Assert.StartsWith("Invalid parameter provided.", unknown)
+        Assert.Contains(APIText, unknown)
+    End Sub
+
+    <Fact>
+    Public Sub EventsOfTheActiveCategories()
+        Dim events = Json("/events")("data")
+        Assert.Equal({"Boys -45kg", "Girls -44kg", "Men -55kg", "Women -57kg"}, events.Select(Function(e) CStr(e("attributes")("name"))))
+        Dim one = Json("/events/22408ef4-8806-4a62-8b35-7eeb9446b15d")("data").Single()
+        Assert.Equal("Seniors", CStr(one("attributes")("division")))
+        Assert.Equal("FEMALE", CStr(one("attributes")("gender")))
+        Assert.Equal("W -57kg", CStr(one("attributes")("weightCategory")))
+    End Sub
+
+    <Fact>
+    Public Sub ParticipantsByStartNumberGalAndCoachGol()
+        Assert.Equal(16, Json("/participants")("data").Count)
+        Dim athlete = Json("/participants/TPL-9")
+        Assert.Equal("Olivia", CStr(athlete("data")(0)("attributes")("givenName")))
+        Assert.Equal("Leeds Taekwondo Academy", CStr(athlete("included")(0)("attributes")("name")))
+        Assert.Equal("Taylor", CStr(Json("/participants/GBR-6034")("data")(0)("attributes")("familyName")))
+        Dim coach = Json("/participants/NED-C123")("data")(0)
+        Assert.Equal("COACH", CStr(coach("attributes")("mainRole")))
+        Assert.Equal("ORG_NED-C123", CStr(coach("relationships")("organization")("data")("id")))
+    End Sub
+
+    <Fact>
+    Public Sub CompetitorsWithRankSeedAndCountry()
+        Assert.Equal(16, Json("/competitors")("data").Count)
+        Dim emma = Json("/competitors/NED-2402")("data").Single()
+        Assert.Equal("Emma Visser", CStr(emma("attributes")("tvName")))
+        Assert.Equal(1, CInt(emma("attributes")("seed")))
+        Assert.Equal(2, CInt(emma("attributes")("rank")))
+        Assert.Equal("NED", CStr(emma("attributes")("country")))
+        Assert.Equal("ORG_NED-2402", CStr(emma("relationships")("organization")("data")("id")))
+    End Sub
+
+    <Fact>
+    Public Sub OrganizationsAndTheClubOfAGal()
+        Dim clubs = Json("/organizations")("data")
+        Assert.Equal(7, clubs.Count)
+        Assert.Equal(clubs.Select(Function(c) CStr(c("attributes")("name"))).OrderBy(Function(n) n, StringComparer.OrdinalIgnoreCase), clubs.Select(Function(c) CStr(c("attributes")("name"))))
+        Dim club = Json("/organizations/GBR-6034")("data").Single()
+        Assert.Equal("Leeds Taekwondo Academy", CStr(club("attributes")("name")))
+        Assert.Equal("GBR", CStr(club("attributes")("country")))
+    End Sub
+
+    <Fact>
+    Public Sub MatchesOfTheDayWithTheirIncludesFiltersAndUnknownNumber()
+        Dim matches = Json("/matches")
+        Assert.Equal({"101", "102", "103", "104", "201"}, Ids(matches("data")))
+        Dim included = matches("included").ToList()
+        Dim config = included.First(Function(i) CStr(i("type")) = "match-configurations" AndAlso CStr(i("id")).StartsWith("102_"))
+        Assert.Equal(3, CInt(config("attributes")("rounds")))
+        Assert.Equal("1:30", CStr(config("attributes")("timing")("round")))
+        Assert.Contains(included, Function(i) CStr(i("type")) = "match-referee-assignments" AndAlso CStr(i("id")) = "102")
+        Assert.Contains(included, Function(i) CStr(i("id")) = "NED-2341" AndAlso CStr(i("attributes")("tvName")) = "Daan de Vries")
+
+        Assert.Equal({"201", "202", "203"}, Ids(Json("/matches?filter[mat]=2")("data")))
+        Assert.Equal({"201", "202", "203", "101", "102"}, Ids(Json("/matches?sort=-mat")("data")))
+        Dim dayTwo = Json("/matches/day2-101")("data").Single()
+        Assert.Equal("NED-2402", CStr(dayTwo("relationships")("homeCompetitor")("data")("id")))
+        Assert.Equal("ESP-5120", CStr(dayTwo("relationships")("awayCompetitor")("data")("id")))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/matches/999"))
+    End Sub
+
+    <Fact>
+    Public Sub ResultOfAFinishedMatch()
+        Dim match = Json("/matches/201/result")("data").Single()("attributes")
+        Assert.Equal("PTG", CStr(match("result")("decision")))
+        Assert.Equal("WIN", CStr(match("result")("homeType")))
+        Assert.Equal("LOSS", CStr(match("result")("awayType")))
+        Assert.Equal({17, 5}, {CInt(match("score")("home")), CInt(match("score")("away"))})
+        Assert.Equal({1, 3}, {CInt(match("penalties")("home")), CInt(match("penalties")("away"))})
+    End Sub
+
+    <Fact>
+    Public Sub ActionsOfAMatch()
+        Dim match = Json("/matches/202/actions")("data").Single()
+        Assert.Equal("202", CStr(match("attributes")("number")))
+        Assert.Equal({9, 11}, {CInt(match("attributes")("score")("home")), CInt(match("attributes")("score")("away"))})
+        Assert.Equal("BEL-1213", CStr(match("relationships")("homeCompetitor")("data")("id")))
+    End Sub
+
+    <Fact>
+    Public Sub ResultDetailWithTheRoundScores()
+        Dim match = Json("/resultdetail/day1-201")("data").Single()("attributes")
+        Assert.Equal({7, 2}, {CInt(match("IntermediateResult1")("scorehome")), CInt(match("IntermediateResult1")("scoreaway"))})
+        Assert.Equal("R-PTG", CStr(match("IntermediateResult3")("decision")))
+        Assert.Equal(17, CInt(match("IntermediateResult3")("scorehome")))
+    End Sub
+
+    <Fact>
+    Public Sub SessionsAndMatchConfigurationsAnswer()
+        Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/sessions"))
+        Assert.Equal("", F.HttpGet("/matchconfigurations"))
+    End Sub
+End Class
