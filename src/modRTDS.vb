@@ -32,6 +32,7 @@ Module modRTDS
                     'close the Stream object.
                     dataStream.Close()
                 End Using
+                request.GetResponse().Close()
 
                 If ShowDataWT Then
                     ' Workers run off the UI thread, so the log box is updated through Invoke.
@@ -83,6 +84,7 @@ Module modRTDS
                     'close the Stream object.
                     dataStream.Close()
                 End Using
+                request.GetResponse().Close()
 
                 If ShowDataWT Then
                     WS_Main_public.txtCommunication.Invoke(
@@ -140,6 +142,7 @@ Module modRTDS
                     'close the Stream object.
                     dataStream.Close()
                 End Using
+                request.GetResponse().Close()
 
                 If ShowDataWT Then
                     WS_Main_public.txtCommunication.Invoke(
@@ -185,6 +188,7 @@ Module modRTDS
                     'close the Stream object.
                     dataStream.Close()
                 End Using
+                request.GetResponse().Close()
 
                 If ShowDataWT Then
                     WS_Main_public.txtCommunication.Invoke(

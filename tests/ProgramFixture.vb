@@ -119,7 +119,7 @@ Public Class ProgramFixture
 
     ''' <summary>One value from the tournament file, read through SQLite as the program left it.</summary>
     Public Function Scalar(sql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & Path.Combine(DataDir, "tn-01.mdb"))
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(DataDir, "tn-01.mdb") & ";Journal Mode=WAL")
             cn.Open()
             Using cmd As New SqliteCommand(sql, cn)
                 Return cmd.ExecuteScalar()
