@@ -21,7 +21,7 @@ Module WebserverCallerdata
         Dim callerdataVeld As String = ""
 
         Try
-            Port = GetSetting("TP4_Webserver", "Algemeen", "Callerdata_Port", "8085")
+            Port = GetSetting("TP4_Webserver", "Algemeen", "Callerdata_PORT", "8087")
             ServerCallerdata = New Webserver2.SimpleWebServer2("http://+:" & Port & "/")
             'Handle the event of the httpclient
             AddHandler ServerCallerdata.RequestReceived,
