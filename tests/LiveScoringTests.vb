@@ -118,12 +118,12 @@ Public Class LiveScoringTests
 
     <Fact>
     Public Sub TheLogShowsBodiesOnlyWithTheDataToggleOnAndClearsEmptyLogAndQueues()
-        F.Ui(Sub()
-                 F.Main.RadPageView1.SelectedPage = F.Main.pageCommunication
-                 F.Main.ToggleData.Value = False
-                 F.Main.cmdClear.PerformClick()
-             End Sub)
-        Assert.Equal("", F.Ui(Function() F.Main.txtCommunication.Text))
+        Assert.Equal("", F.Ui(Function()
+                                  F.Main.RadPageView1.SelectedPage = F.Main.pageCommunication
+                                  F.Main.ToggleData.Value = False
+                                  F.Main.cmdClear.PerformClick()
+                                  Return F.Main.txtCommunication.Text
+                              End Function))
         F.HttpGet("/eventname")
         Assert.Contains("/eventname", F.Ui(Function() F.Main.txtCommunication.Text))
         Assert.DoesNotContain("Amsterdam", F.Ui(Function() F.Main.txtCommunication.Text))

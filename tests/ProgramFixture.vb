@@ -36,7 +36,8 @@ Public Class ProgramFixture
         uiThread.SetApartmentState(ApartmentState.STA)
         uiThread.Start()
         Main = WaitFor(Function() Application.OpenForms.OfType(Of WS_Main).FirstOrDefault())
-        WaitFor(Function() Ui(Function() Main.Visible))
+        ' The API text is set at the end of WS_Main_Load, which pumps messages part-way through.
+        WaitFor(Function() Ui(Function() Main.txtAPI.Text <> ""))
         OpenSample()
         WaitFor(Function() Ui(Function() Main.cmdStartComm.Visible))
         Ui(Sub() Main.cmdStartComm.PerformClick())

@@ -9,9 +9,10 @@ Public Class TournamentPageTests
     <Fact>
     Public Sub ApplyListsTheTournamentsOfTheDataFolderAndRefusesAFolderWithoutThem()
         Dim before = F.Ui(Function() F.Main.cmbToernooi.Items.Count)
+        Dim emptyFolder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
         F.Ui(Sub()
                  F.Main.RadPageView1.SelectedPage = F.Main.pageTournament
-                 F.Main.txtDatadir.Text = IO.Path.GetTempPath()
+                 F.Main.txtDatadir.Text = emptyFolder
              End Sub)
         F.Main.BeginInvoke(Sub() F.Main.cmdApply.PerformClick())
         Assert.Contains("The path to the data directory is not correct", F.CloseMessageBox())
