@@ -85,9 +85,9 @@ Public Class WS_DaedoScreens
                 awaycp.Add(New AwayCompetitor)
             Next
 
-            m.Close()
             Me.Show()
         End If
+        m.Close()
 
     End Sub
 

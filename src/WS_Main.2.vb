@@ -267,47 +267,50 @@ Partial Class WS_Main
 
 
         'RTDS thread
-        Dim rtds1thread = New Threading.Thread(AddressOf CreateRTDS1Output) With {
+        rtds1thread = New Threading.Thread(AddressOf CreateRTDS1Output) With {
             .Name = "RTDS1 Output",
             .Priority = ThreadPriority.AboveNormal
         }
         rtds1thread.Start()
 
-        Dim rtds2thread = New Threading.Thread(AddressOf CreateRTDS2Output) With {
+        rtds2thread = New Threading.Thread(AddressOf CreateRTDS2Output) With {
             .Name = "RTDS2 Output",
             .Priority = ThreadPriority.AboveNormal
         }
         rtds2thread.Start()
 
-        Dim TaekoPlanThread = New Threading.Thread(AddressOf CreateTaekoPlanOutput) With {
+        TaekoPlanThread = New Threading.Thread(AddressOf CreateTaekoPlanOutput) With {
             .Name = "TaekoPlan Output",
             .Priority = ThreadPriority.AboveNormal
         }
         TaekoPlanThread.Start()
 
-        Dim OriginalThread = New Threading.Thread(AddressOf CreateOriginalOutput) With {
+        OriginalThread = New Threading.Thread(AddressOf CreateOriginalOutput) With {
             .Name = "Original Output",
             .Priority = ThreadPriority.AboveNormal
         }
         OriginalThread.Start()
 
-        Dim Processdatathread = New Threading.Thread(AddressOf WebserverWorldTaekwondo.ProcessData) With {
+        Processdatathread = New Threading.Thread(AddressOf WebserverWorldTaekwondo.ProcessData) With {
             .Name = "Process actions",
             .Priority = ThreadPriority.AboveNormal
         }
         Processdatathread.Start()
 
-        Dim ScoreboardThread = New Threading.Thread(AddressOf CreateScoreboardOutput) With {
+        ScoreboardThread = New Threading.Thread(AddressOf CreateScoreboardOutput) With {
             .Name = "Internal Scoreboard",
             .Priority = ThreadPriority.AboveNormal
         }
         ScoreboardThread.Start()
 
-        Dim connthread = New Threading.Thread(Sub() TestConnections()) With {
+        connthread = New Threading.Thread(Sub() TestConnections()) With {
             .Name = "Test connections",
             .Priority = ThreadPriority.Normal
         }
         connthread.Start()
+        ' Disabling Start stops the threads being started a second time, also when the read below
+        ' finds no row.
+        cmdStartComm.Enabled = False
 
         txtCommunication.BackColor = Color.White
 
@@ -341,14 +344,12 @@ Partial Class WS_Main
             ElseIf WT_Toernooitype = 4 Then
                 lblToernooitype.Text = "PARA Kyorugi"
             End If
-            Reader.Close()
             RadPageView1.SelectedPage = pageCommunication
             LogError("Webserver started")
-            ' WebserverStarted lets Timer1 show the scoreboard button. Disabling Start stops the
-            ' threads being started a second time.
+            ' WebserverStarted lets Timer1 show the scoreboard button.
             WebserverStarted = True
-            cmdStartComm.Enabled = False
         End If
+        Reader.Close()
     End Sub
 
 

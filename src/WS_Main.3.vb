@@ -334,7 +334,9 @@ Partial Public Class WS_Main
                 End If
 
             Catch ex As Exception
-
+                ' A probe that throws (a port that is no number) ends this press as well.
+                TestPSS = False
+                Invoke(New MethodInvoker(Sub() cmdTestPSS.Text = "Test connection"))
             End Try
 
             Threading.Thread.Sleep(2000)

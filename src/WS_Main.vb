@@ -143,8 +143,8 @@ Partial Public Class WS_Main
                     End If
                 Next
             End With
-            rs1.Close()
         End If
+        rs1.Close()
     End Sub
 
     Private Sub cmbToernooi_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbToernooi.SelectedIndexChanged
@@ -170,7 +170,10 @@ Partial Public Class WS_Main
                 cmd = New OleDbCommand("Select * from toernooiTKW", cn)
                 rs = cmd.ExecuteReader
                 ' Only the first row of toernooiTKW is read.
-                rs.Read()
+                If Not rs.Read() Then
+                    rs.Close()
+                    Exit Sub
+                End If
                 startdatum = rs.Item("Start")
                 finaledatum = rs.Item("finale")
                 With cmbDatum

@@ -80,7 +80,7 @@ Module modFuncties
         Dim retval = False
         If (Not frm Is Nothing) Then
             For Each openForm As Form In Application.OpenForms
-                If UCase(openForm.Name) = UCase(frm.Name) And (frmtag = "" Or frmtag = frm.Tag) Then
+                If UCase(openForm.Name) = UCase(frm.Name) And (frmtag = "" Or frmtag = openForm.Tag) Then
                     retval = True
                     Exit For
                 End If
@@ -141,10 +141,10 @@ Module modFuncties
             End If
         ElseIf Left(sep_wed, 1) >= "A" Then
             If Len(sep_wed) = 3 And InStr(sep_wed, ".") = 0 Then
-                sep_wed = "0" & Trim(Str(Asc(Left(sep_wed, 1)) - 64)) & Mid(sep_wed, 2)
+                sep_wed = Right("0" & Trim(Str(Asc(Left(sep_wed, 1)) - 64)), 2) & Mid(sep_wed, 2)
             End If
             If Len(sep_wed) = 5 And InStr(sep_wed, ".") > 0 Then
-                sep_wed = "0" & Trim(Str(Asc(Left(sep_wed, 1)) - 64)) & Mid(sep_wed, 2)
+                sep_wed = Right("0" & Trim(Str(Asc(Left(sep_wed, 1)) - 64)), 2) & Mid(sep_wed, 2)
             End If
         End If
 

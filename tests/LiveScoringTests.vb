@@ -114,6 +114,18 @@ Public Class LiveScoringTests
         ProgramFixture.WaitFor(Function() F.Ui(Function() F.Main.cmdTestPSS.Enabled))
         F.Ui(Sub() F.Main.cmdTestPSS.PerformClick())
         Assert.True(ProgramFixture.WaitFor(Function() F.Ui(Function() F.Main.lblPSS.Text = "Host 127.0.0.1 with port " & F.WtPort & " is OK")))
+
+        ' A port that is no number: the press still ends within two cycles of the connection tests.
+        F.Ui(Sub()
+                 F.Main.txtPort.Text = "x"
+                 F.Main.cmdTestPSS.PerformClick()
+             End Sub)
+        Try
+            Threading.Thread.Sleep(4500)
+            Assert.Equal("Test connection", F.Ui(Function() F.Main.cmdTestPSS.Text))
+        Finally
+            F.Ui(Sub() F.Main.txtPort.Text = F.WtPort.ToString)
+        End Try
     End Sub
 
     <Fact>

@@ -19,6 +19,14 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub StartKeepsItsWorkerThreadsWhereClosingTheWindowStopsThem()
+        For Each worker In {rtds1thread, rtds2thread, TaekoPlanThread, OriginalThread, Processdatathread, ScoreboardThread, connthread}
+            Assert.True(worker IsNot Nothing AndAlso worker.IsAlive)
+        Next
+        Assert.False(F.Ui(Function() F.Main.cmdStartComm.Enabled))
+    End Sub
+
+    <Fact>
     Public Sub ASetupFieldTypedIsSavedForTheNextStart()
         F.Ui(Sub() F.Main.txtRTDSPort2.Text = "9123")
         Assert.Equal("9123", GetSetting(ProgramFixture.App, "Algemeen", "RTDS_PORT2", ""))
