@@ -33,6 +33,7 @@ Module WebserverWorldTaekwondo
             AddHandler listener.RequestReceived, AddressOf Request_Receive_WT
             listener.ServerStart()
         Catch ex As Exception
+            LogError("WT webserver on port " & Webserverport & " did not start: " & ex.GetBaseException.ToString)
         End Try
 
 
@@ -62,7 +63,8 @@ Module WebserverWorldTaekwondo
                     End If
                     webserverdata.RemoveAt(0)
                 Catch ex As Exception
-
+                    ' An item that fails is dropped too, so it cannot block the items behind it.
+                    webserverdata.RemoveAt(0)
                 End Try
                 processingrequest = False
             End If
@@ -136,7 +138,7 @@ Module WebserverWorldTaekwondo
         End Try
 
         Try
-            If Not IsNothing(jdata("relationships")("match")) Then
+            If Not IsNothing(jdata("relationships")) AndAlso Not IsNothing(jdata("relationships")("match")) Then
                 If jdata("relationships")("match")("data")("id").ToString.Length = 3 And Not jdata("relationships")("match")("data")("id").ToString.Contains(".") Then
                     baan = Left(jdata("relationships")("match")("data")("id").ToString, 1)
                 ElseIf jdata("relationships")("match")("data")("id").ToString.Length = 4 And Not jdata("relationships")("match")("data")("id").ToString.Contains(".") Then
@@ -732,10 +734,10 @@ Module WebserverWorldTaekwondo
                     ElseIf action = "ADJUST_SCORE" And LastAction = "SCORE_AWAY_HEAD" Then
                         SQL = "Update toernooiindexPSS set thead" & Redname & "=thead" & Redname & "+1,head" & Redname & "=head" & Redname & "-1,pointsblue=" & ScoreBlue & ",pointsred=" & scorered & "   where volgnummer=" & VolgNR
                         ExecuteSQL(SQL, cn)
-                    ElseIf action = "ADJUST_SCORE" And LastAction = "SCORE_HOME_BODY" Then
+                    ElseIf action = "ADJUST_SCORE" And LastAction = "SCORE_HOME_KICK" Then
                         SQL = "Update toernooiindexPSS set tbody" & Bluename & "=tbody" & Bluename & "+1,body" & Bluename & "=body" & Bluename & "-1,pointsblue=" & ScoreBlue & ",pointsred=" & scorered & "   where volgnummer=" & VolgNR
                         ExecuteSQL(SQL, cn)
-                    ElseIf action = "ADJUST_SCORE" And LastAction = "SCORE_AWAY_BODY" Then
+                    ElseIf action = "ADJUST_SCORE" And LastAction = "SCORE_AWAY_KICK" Then
                         SQL = "Update toernooiindexPSS set tbody" & Redname & "=tbody" & Redname & "+1,body" & Redname & "=body" & Redname & "-1,pointsblue=" & ScoreBlue & ",pointsred=" & scorered & "   where volgnummer=" & VolgNR
                         ExecuteSQL(SQL, cn)
                     ElseIf action = "ADJUST_SCORE" Then
@@ -818,9 +820,10 @@ Module WebserverWorldTaekwondo
 
             Dim clientip As String = context.Request.RemoteEndPoint.ToString
 
-            context.Request.InputStream.Read(buf, 0, 2048) '#1 read het eerste deel van de weergevraging
-
-            receivedata = Encoding.UTF8.GetString(buf).Replace(Chr(0), "")
+            ' The whole body, however long it is and in however many parts it arrives.
+            Using bodyReader As New StreamReader(context.Request.InputStream, Encoding.UTF8)
+                receivedata = bodyReader.ReadToEnd().Replace(Chr(0), "")
+            End Using
 
             Dim bytestring As Byte() = System.Text.Encoding.ASCII.GetBytes(extramessage & "/" & receivedata & vbCrLf & vbCrLf)
 

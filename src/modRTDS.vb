@@ -113,7 +113,8 @@ Module modRTDS
     End Function
 
     ''' <summary>
-    ''' Data is expected as "matchid/resultbody". Only the text after the first slash is posted.
+    ''' Data is expected as "matchid/resultbody". Only the text after the first slash is posted; an
+    ''' entry without a slash is dropped. A failed post returns False, so the result stays queued.
     ''' </summary>
     Public Function SendDataToTaekoPlan(Data As String, Optional addinfo As String = "") As Boolean
         Dim tpurl As Uri
@@ -122,6 +123,7 @@ Module modRTDS
         If Not URLTP = "" Then
             'Split Data in MatchID and Post request
             Dim pos As Integer = InStr(Data, "/")
+            If pos = 0 Then Return True
             matchid = Data.Substring(0, pos - 1)
             resultdata = Data.Substring(pos)
             ' The match id goes into the URL path unescaped, so a slash or space in it changes the
@@ -163,7 +165,7 @@ Module modRTDS
                     New Action(Sub()
                                    WS_Main_public.txtCommunication.AppendText(Now.ToString("HH:mm:ss.fff tt") & "  " & "TaekoPlan Error:  " & ex.Message & " (" & webserverdataresult.Count & ")" & vbNewLine)
                                End Sub))
-                Return True
+                Return False
             End Try
 
         Else
@@ -286,8 +288,8 @@ Module modRTDS
         Loop
     End Sub
     ''' <summary>
-    ''' Entries are not checked for Nothing here. A Nothing entry reaches the split in
-    ''' SendDataToTaekoPlan, and the exception is swallowed below.
+    ''' Entries are not checked for Nothing here. SendDataToTaekoPlan drops a Nothing entry as one
+    ''' without a slash.
     ''' </summary>
     Public Sub CreateTaekoPlanOutput()
         Dim threadbusy As Boolean = True

@@ -43,8 +43,10 @@ Public Class LiveScoringTests
         Post("103", Action("103", "MATCH_LOADED", 1, 0, 0))
         Post("103", Action("103", "SCORE_HOME_HEAD", 1, 3, 0))
         Post("103", "{""data"":{""type"":""match-actions"",""attributes"":{""action"":")
-        Post("103", Action("103", "PENALTY_AWAY", 1, 4, 0, penaltiesAway:=1))
-        Post("103", Action("103", "SCORE_AWAY_PUNCH", 2, 4, 1, penaltiesAway:=1))
+        Post("103", "{""data"":{""type"":""match-actions"",""id"":""1"",""status"":""INTERMEDIATE"",""relationships"":{""match"":{""data"":{""type"":""matches"",""id"":""103""}}}}}")
+        ' Without relationships the match is the one of the path.
+        Post("103", Action("103", "PENALTY_AWAY", 1, 4, 0, penaltiesAway:=1).Replace(",""relationships"":{""match"":{""data"":{""type"":""matches"",""id"":""103""}}}", ""))
+        Post("103", Action("103", "SCORE_AWAY_PUNCH", 2, 4, 1, penaltiesAway:=1, description:=New String("x"c, 3000)))
         Post("103", Action("103", "ROUND_END", 1, 4, 0, "INTERMEDIATE", 1))
         Post("103", Action("103", "MATCH_END", 3, 12, 5, "UNCONFIRMED", 2))
         Post("103", Action("103", "MATCH_END", 3, 12, 5, "MATCH_END", 2))
@@ -52,9 +54,17 @@ Public Class LiveScoringTests
         Assert.Equal("R3 1:10", ProgramFixture.WaitFor(Function() TryCast(F.Scalar("select FinalResultAt from toernooiindex where volgnummer=3"), String)))
         Assert.Equal(3L, F.Scalar("select count(*) from PSS_Acties where volgnummer=3"))
         Assert.Equal("SCORE_HOME_HEAD,PENALTY_AWAY,SCORE_AWAY_PUNCH", F.Scalar("select group_concat(actie) from PSS_Acties where volgnummer=3"))
+        Assert.Equal(3000L, F.Scalar("select length(description) from PSS_Acties where volgnummer=3 and actie='SCORE_AWAY_PUNCH'"))
         Assert.Equal("1,1,1,4,0,1,WIN,R-PTF,PTF,12,5,2,R3 1:10",
                      F.Scalar("select head1Blue||','||warnings1Red||','||punch2Red||','||intermediate1Blue||','||intermediate1Red||','||Warnings1Red||','||Wintype1Blue||','||wintyperound1||','||" &
                               "Wintype||','||PointsBlue||','||PointsRed||','||WarningsRed||','||FinalResultAt from toernooiindexPSS where volgnummer=3"))
+    End Sub
+
+    <Fact>
+    Public Sub AnAdjustedKickIsRegisteredAsATurningKick()
+        Post("102", Action("102", "SCORE_HOME_KICK", 1, 2, 0))
+        Post("102", Action("102", "ADJUST_SCORE", 1, 4, 0))
+        Assert.Equal("1,0,4", ProgramFixture.WaitFor(Function() TryCast(F.Scalar("select tbody1Blue||','||body1Blue||','||PointsBlue from toernooiindexPSS where volgnummer=2 and PointsBlue=4"), String)))
     End Sub
 
     <Fact>
@@ -80,6 +90,22 @@ Public Class LiveScoringTests
         Assert.NotNull(ProgramFixture.WaitFor(Function() F.Results.All().FirstOrDefault(Function(r) r.Value = unconfirmed).Key))
         Assert.Contains(New KeyValuePair(Of String, String)("/matches/203/results/", result), F.Results.All())
         Assert.Contains(New KeyValuePair(Of String, String)("/matches/203/results/", unconfirmed), F.Results.All())
+    End Sub
+
+    <Fact>
+    Public Sub AResultTheReceiverMissesIsSentAgainAndAnEmptyEntryIsPassedBy()
+        F.Ui(Sub()
+                 F.Main.cmdClear.PerformClick()
+                 webserverdataresult.Add(Nothing)
+                 F.Main.txtTaekoPlanPort.Text = ProgramFixture.FreePort().ToString
+             End Sub)
+        Try
+            Post("104", "{""data"":{""type"":""match-results"",""id"":""104"",""attributes"":{""winner"":""home""}}}")
+            Assert.True(ProgramFixture.WaitFor(Function() F.Ui(Function() F.Main.txtCommunication.Text.Contains("TaekoPlan Error"))))
+        Finally
+            F.Ui(Sub() F.Main.txtTaekoPlanPort.Text = F.Results.Port.ToString)
+        End Try
+        Assert.NotNull(F.Results.WaitForBody("""id"":""104"""))
     End Sub
 
     <Fact>
