@@ -71,6 +71,7 @@ Module WebserverCallerdata
 
                                 Case "/caller/checkin"
                                     vrdata = Split(bVal, "|")
+                                    updateVeld = ""
                                     If vrdata(0) = "blue" Then
                                         updateVeld = "call1"
                                     ElseIf vrdata(0) = "red" Then
@@ -78,7 +79,7 @@ Module WebserverCallerdata
                                     End If
                                     Dim callValue As Long
                                     Dim volgnummer As Long
-                                    If Long.TryParse(vrdata(1), callValue) AndAlso Long.TryParse(vrdata(2), volgnummer) Then
+                                    If updateVeld <> "" AndAlso Long.TryParse(vrdata(1), callValue) AndAlso Long.TryParse(vrdata(2), volgnummer) Then
                                         SQLQuery = "Update toernooiindex set " & updateVeld & "=" & callValue & " where volgnummer=" & volgnummer
                                         ExecuteSQL(SQLQuery, cn)
                                     End If
@@ -108,6 +109,7 @@ Module WebserverCallerdata
                         Return True
 
                     Catch ex As Exception
+                        ResultaatJSON = ""
                     End Try
 
                     Return True
@@ -117,7 +119,7 @@ Module WebserverCallerdata
             ServerCallerdata.ServerStart()
 
         Catch ex As Exception
-
+            LogError("Callerdata webserver did not start: " & ex.GetBaseException.ToString)
         End Try
     End Sub
 #End Region

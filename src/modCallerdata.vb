@@ -43,8 +43,8 @@ Module modCallerdata
         Dim Ronde As String = ""
         Dim partijcodeWaarde As String = ""
 
-        ' Any error resumes at the statement after the failing one, so a bad row or field does not
-        ' stop the remaining output.
+        ' Any error is logged and ends the function with "", so no line is built from the values of
+        ' an earlier row.
         On Error GoTo CookieError
 
         Dim topsort As String = ""
@@ -151,16 +151,17 @@ Module modCallerdata
                     Callerdata(court) = Callerdata(court) & CallerdataLine & Chr(13)
 
                 End While
-                dr.Close()
                 If Callerdata(court) <> "" Then Callerdata(court) = Callerdata(court) & vbCrLf
 
                 RetrieveCallerdata = Callerdata(court)
             End With
         End If
+        dr.Close()
         Exit Function
 
 CookieError:
-        Resume Next
+        LogError("Callerdata court " & court & ": " & Err.Description)
+        If dr IsNot Nothing Then dr.Close()
 
     End Function
 

@@ -34,9 +34,28 @@ Public Class CallerAppTests
              End Sub)
         Try
             Assert.Empty(CourtLines(2))
+            ' No day chosen: the query fails, and the answer is empty.
+            F.Ui(Sub() F.Main.cmbDatum.SelectedIndex = -1)
+            Assert.Empty(CourtLines(2))
         Finally
             F.OpenSample()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub APortInUseIsLogged()
+        Dim log = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Logging", "WebserverLoggingError-" & Format(Now, "yyyyMMdd") & ".txt")
+        Dim logged = If(IO.File.Exists(log), IO.File.ReadAllText(log).Length, 0)
+        Dim busy As New Net.Sockets.TcpListener(Net.IPAddress.Any, ProgramFixture.FreePort())
+        busy.Start()
+        Try
+            SaveSetting(ProgramFixture.App, "Algemeen", "Callerdata_PORT", CType(busy.LocalEndpoint, Net.IPEndPoint).Port)
+            WebserverCallerdata.CallerDataDetail()
+        Finally
+            SaveSetting(ProgramFixture.App, "Algemeen", "Callerdata_PORT", F.CallerPort)
+            busy.Stop()
+        End Try
+        Assert.Contains("Callerdata webserver did not start", IO.File.ReadAllText(log).Substring(logged))
     End Sub
 
     <Fact>
