@@ -22,7 +22,7 @@ Module modGetEvent
 
             ' The join expects poule_indeling.leeftijdcategorie to be one less than the matching
             ' leeftijdcategorien.id. Because it is a left join, an active category with no pools
-            ' still yields a row whose pool columns are null.
+            ' still yields a row whose pool columns are null; such rows are skipped below.
             sSQL = "Select lc.omschrijving,pi.geslacht,pi.naam,GUID_poule,measurement from leeftijdcategorien lc left join poule_indeling pi on pi.leeftijdcategorie+1=lc.id where actief=true "
             If Addinfo <> "" Then
                 sSQL += " and GUID_poule=? "
@@ -39,6 +39,7 @@ Module modGetEvent
                 Return Nothing
             End If
             While drXp.Read
+                If IsDBNull(drXp("GUID_poule")) Then Continue While
                 Dim MeasurementText As String = ""
                 ' Any Measurement value other than 0 or 1 leaves the unit empty.
                 If drXp("Measurement") = 0 Then
@@ -53,34 +54,31 @@ Module modGetEvent
 
                 Select Case Toernooitype
                     Case -1
-                        ' This modal box appears once per row and halts the request until someone
-                        ' closes it.
-                        MsgBox("Please enter tournament type in de the basic tournament settings. For now 'Taekwondo Kyorugi' is assumed to be correct.", MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, "Match-configuration")
+                        ' Logged once per row.
+                        LogError("Please enter tournament type in de the basic tournament settings. For now 'Taekwondo Kyorugi' is assumed to be correct.")
                     Case 0
                     Case 4
                 End Select
 
                 Dim Event_Name As String = ""
 
-                ' Only these exact division names, plus any name containing "Kids", get an event
-                ' name. Any other division leaves Event_Name empty.
-                If drXp("omschrijving") = "Children" Then
+                ' Divisions are matched case-insensitively, as in GetEventAttributes: minimes,
+                ' children, kids and cadets are Boys/Girls, any other division Men/Women.
+                If LCase(drXp("omschrijving")).StartsWith("chi") Or LCase(drXp("omschrijving")).StartsWith("min") Then
                     Event_Name = IIf(drXp("geslacht") = 0, "Boys ", "Girls ") & wUse
-                ElseIf drXp("omschrijving").contains("Kids") Then
+                ElseIf LCase(drXp("omschrijving")).contains("kids") Then
                     Event_Name = IIf(drXp("geslacht") = 0, "Boys ", "Girls ") & wUse
-                ElseIf drXp("omschrijving") = "Cadets" Then
+                ElseIf LCase(drXp("omschrijving")).StartsWith("cad") Then
                     Event_Name = IIf(drXp("geslacht") = 0, "Boys ", "Girls ") & wUse
-                ElseIf drXp("omschrijving") = "Juniors" Then
+                ElseIf LCase(drXp("omschrijving")).StartsWith("jun") Then
                     Event_Name = IIf(drXp("geslacht") = 0, "Men ", "Women ") & wUse
-                ElseIf drXp("omschrijving") = "Seniors" Then
+                Else
                     Event_Name = IIf(drXp("geslacht") = 0, "Men ", "Women ") & wUse
                 End If
 
                 Dim data As New cls_JSON_Event.JSON_Event
                 data.type = "events"
-                ' Every event carries the requested GUID as its id, so an empty Addinfo gives
-                ' every event an empty id.
-                data.id = Addinfo
+                data.id = drXp("GUID_poule").ToString
 
                 data.attributes = New cls_JSON_Event.JSON_EventAttributes
                 With data.attributes
@@ -116,6 +114,7 @@ Module modGetEvent
             Return CleanUpJSON(document)
         Catch ex As Exception
             ' Any failure, including an empty toernooitkw table, returns Nothing.
+            If drXp IsNot Nothing Then drXp.Close()
             Return Nothing
         End Try
 
@@ -162,7 +161,7 @@ Module modGetEvent
                     ' For any tournament type other than -1, 0 or 4, discipline stays unset.
                     Select Case Toernooitype
                         Case -1
-                            MsgBox("Please enter tournament type in de the basic tournament settings. For now 'Taekwondo Kyorugi' is assumed to be correct.", MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, "Match-configuration")
+                            LogError("Please enter tournament type in de the basic tournament settings. For now 'Taekwondo Kyorugi' is assumed to be correct.")
                             EventAttr.discipline = "Taekwondo Kyorugi"
                         Case 0
                             EventAttr.discipline = "Taekwondo Kyorugi"
@@ -213,6 +212,7 @@ Module modGetEvent
 
             Return EventAttr
         Catch ex As Exception
+            If drXp IsNot Nothing Then drXp.Close()
             Return Nothing
         End Try
 

@@ -1,14 +1,13 @@
 Module modGetMatchActions
     ''' <summary>
     ''' Returns the JSON text, the string "204 No Content" when no match qualifies, or Nothing when
-    ''' anything fails. filters and sorting must be lists (empty is fine); Nothing reaches .Count
-    ''' below, which throws and so returns Nothing.
+    ''' anything fails. filters and sorting may be Nothing or empty for none.
     ''' </summary>
     Public Function GetMatchActions(Addinfo As String, Optional filters As List(Of String) = Nothing, Optional includes As List(Of String) = Nothing, Optional sorting As List(Of String) = Nothing)
         'https://api.wt_protocol/data/v1/calendar/tournaments/TPL-1-1102/events/TPL-1-1102-R1-P001/matches <- all matches in event TPL-1-1102-R1°-P001
         'https://api.wt_protocol/data/v1/calendar/tournaments/TPL-1-1102/events/matches/TPL-1-1102-1 
         Dim SQL As String
-        Dim dag_datum As Date
+        Dim dag_datum As Date = SpeelDatum
 
         'in this function the argument addinfo = the partijcode (speeltijd)
 
@@ -25,8 +24,8 @@ Module modGetMatchActions
 
 
         Try
-            ' A purely numeric Addinfo is a match code with no day, so the date later comes from
-            ' the main form's date box.
+            ' A purely numeric Addinfo is a match code with no day, so the date comes from the
+            ' day chosen on the main form.
             If IsNumeric(Addinfo) Then
                 speeltijd = Addinfo
                 der_datum = ""
@@ -55,16 +54,20 @@ Module modGetMatchActions
         ' The day number is 1-based into the dates sorted ascending, so day 1 is the earliest
         ' tournament date.
         If der_datum <> "" Then
-            dag_datum = der_date(CInt(der_datum) - 1)
+            Try
+                dag_datum = der_date(CInt(der_datum) - 1)
+            Catch ex As Exception
+                Return Nothing
+            End Try
         End If
 
         Try
-            If filters.Count <> 0 Then
+            If filters IsNot Nothing AndAlso filters.Count <> 0 Then
                 For Each f As String In filters
-                    ' Strips brackets, encoded brackets and the "filter" prefix, lowercases, then
+                    ' Lowercases, strips brackets, encoded brackets and the "filter" prefix, then
                     ' splits on "=". "filter[mat]=3" becomes {"mat", "3"}. Values are lowercased
                     ' too.
-                    Dim filter() As String = Split(LCase(Replace(Replace(Replace(Replace(Replace(f, "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", "")), "=")
+                    Dim filter() As String = Split(Replace(Replace(Replace(Replace(Replace(LCase(f), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
                     If filter(0) = "mat" Then
                         WHERE &= " And speelveld = ?"
                         ' OLE DB placeholders are positional, so sqlParams must stay in the same
@@ -92,13 +95,13 @@ Module modGetMatchActions
                         Dim GAL As String = Mid(filter(1), InStr(filter(1), "-") + 1) & "Kg"
                         GAL = Replace(GAL, "u", "-")
                         ' Substring match on the poule name; only the first row read is used. With
-                        ' no match, reading pouledln throws and the request returns Nothing.
+                        ' no match, dln stays empty and no match qualifies.
                         SQL = "select * from poule_indeling where instr(fullname, ?) >0 "
                         Dim cmdEvent As New OleDb.OleDbCommand(SQL, cn)
                         cmdEvent.Parameters.AddWithValue("?", GAL)
                         dr = cmdEvent.ExecuteReader
-                        dr.Read()
-                        Dim dln As String = dr("pouledln")
+                        Dim dln As String = ""
+                        If dr.Read() Then dln = dr("pouledln")
                         dr.Close()
                         WHERE &= " And dln=?"
                         sqlParams.Add(dln)
@@ -117,7 +120,7 @@ Module modGetMatchActions
                 Next
             End If
             'sorting is done directly to the database. Order by cannot be executed on obtained JSON records.
-            If sorting.Count <> 0 Then
+            If sorting IsNot Nothing AndAlso sorting.Count <> 0 Then
                 For Each f As String In sorting
                     If f = "mat" Then
                         If ORDERBY = "" Then ORDERBY = " order by " Else ORDERBY &= ","
@@ -266,7 +269,7 @@ Module modGetMatchActions
                                 New JSON_Competitor With {.type = "competitors", .id = S1, .attributes = GetCompetitorAttributes(S1, Nothing, Nothing)},
                                 New JSON_Competitor With {.type = "competitors", .id = S2, .attributes = GetCompetitorAttributes(S2, Nothing, Nothing)},
                                 New JSON_MatchConfiguration With {.type = "match-configurations", .id = MatchConfiguration, .attributes = GetMatchconfigurationAttributes(MatchConfiguration, Nothing, Nothing)},
-                                New JSON_Event With {.type = "events", .id = drMatch("GUID_poule").ToString, .attributes = GetEventAttributes(drMatch("GUID_poule").ToString, Nothing, Nothing)},
+                                New JSON_Event With {.type = "events", .id = drMatch("GUID_poule").ToString, .attributes = GetEventAttributes(drMatch("dln").ToString, Nothing, Nothing)},
                                 New JSON_Participant With {.type = "participants", .id = S1, .attributes = GetParticipantAttributes(S1, Nothing, Nothing)},
                                 New JSON_Participant With {.type = "participants", .id = S2, .attributes = GetParticipantAttributes(S2, Nothing, Nothing)}}
                             included_objects.Add(New JSON_RefereeAssignment With {.type = "match-referee-assignments", .id = Partijcode(drMatch("speeltijd").ToString), .attributes = GetRefereeAssignmentAttributes(RefereeAssignment, Nothing, Nothing, False, True)})
@@ -298,6 +301,7 @@ Module modGetMatchActions
         Catch ex As Exception
             ' Any failure shows a message box, logs the base exception and returns Nothing instead
             ' of a status text.
+            If drMatch IsNot Nothing Then drMatch.Close()
             MsgBox(ex.GetBaseException)
             LogError("WT protocol Matches" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
             Return Nothing

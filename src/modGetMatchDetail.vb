@@ -5,13 +5,12 @@ Module modGetMatchDetail
     ''' <summary>
     ''' Addinfo is either a bare match number for the date chosen in the form, or a day form such as
     ''' "day2-15": day "2", match "15". Returns JSON text, "204 No Content" when nothing matches, or
-    ''' Nothing after an error. filters and sorting must be lists, not Nothing; pass empty lists for
-    ''' none.
+    ''' Nothing after an error. filters and sorting may be Nothing or empty lists for none.
     ''' </summary>
     Function GetMatchResultDetail(Addinfo As String, Optional filters As List(Of String) = Nothing, Optional includes As List(Of String) = Nothing, Optional sorting As List(Of String) = Nothing)
         Dim localstr As String = ""
         Dim dagnummer As String = "", partijnummer As String = ""
-        Dim speeldatum As Date, partijcodestring As String = ""
+        Dim speeldatum As Date = modGlobal.SpeelDatum, partijcodestring As String = ""
         Dim speeldatumlijst As New List(Of Date)
         ' If maak_partijcode fails for a numeric Addinfo, the error is swallowed and
         ' partijcodestring stays empty, so no match filter is applied.
@@ -46,9 +45,12 @@ Module modGetMatchDetail
         End If
         rs.Close()
         If dagnummer <> "" Then
-            ' A day number above the number of stored days throws here. This is outside the Try,
-            ' so the exception reaches the caller.
-            speeldatum = speeldatumlijst(CInt(dagnummer) - 1)
+            ' A day number that is not one of the stored days returns Nothing.
+            Try
+                speeldatum = speeldatumlijst(CInt(dagnummer) - 1)
+            Catch ex As Exception
+                Return Nothing
+            End Try
         End If
 
         Try
@@ -56,12 +58,12 @@ Module modGetMatchDetail
             ' Values are collected in the same order their "?" markers are appended to strMat,
             ' because OleDb binds parameters by position, not by name.
             Dim filterparameters As New List(Of Object)
-            If filters.Count <> 0 Then
+            If filters IsNot Nothing AndAlso filters.Count <> 0 Then
                 For Each afilter In filters
-                    ' Brackets, their %5b/%5d encodings and the word "filter" are stripped before
-                    ' lowercasing: "filter[mat]=3" becomes {"mat", "3"}. All later comparisons
+                    ' After lowercasing, brackets, their %5b/%5d encodings and the word "filter" are
+                    ' stripped: "filter[mat]=3" becomes {"mat", "3"}. All later comparisons
                     ' expect lowercase values.
-                    Dim filterlijn() As String = Split(LCase(Replace(Replace(Replace(Replace(Replace(afilter, "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", "")), "=")
+                    Dim filterlijn() As String = Split(Replace(Replace(Replace(Replace(Replace(LCase(afilter), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
                     If filterlijn(0) = "mat" Then
                         strMat = strMat & " and speelveld =?"
                         ' Val gives 0 for a non-numeric mat.
@@ -101,11 +103,10 @@ Module modGetMatchDetail
                         Dim cmdEvent As New OleDb.OleDbCommand(localstr, cn)
                         cmdEvent.Parameters.AddWithValue("?", eventnaam)
                         rs = cmdEvent.ExecuteReader
-                        rs.Read()
                         ' Only the first pool whose fullname contains that text is used. If none
-                        ' matches, this read throws, and the whole request returns Nothing from
-                        ' the Catch.
-                        Dim Pouledln As String = rs("pouledln")
+                        ' matches, Pouledln stays empty and no match qualifies.
+                        Dim Pouledln As String = ""
+                        If rs.Read() Then Pouledln = rs("pouledln")
                         rs.Close()
                         strMat = strMat & " And dln=?"
                         filterparameters.Add(Pouledln)
@@ -125,7 +126,7 @@ Module modGetMatchDetail
             End If
             ' Sort keys are applied in the order received and joined with commas. Unknown keys are
             ' ignored.
-            If sorting.Count <> 0 Then
+            If sorting IsNot Nothing AndAlso sorting.Count <> 0 Then
                 For Each asort In sorting
                     If asort = "mat" Then
                         If strSorting = "" Then
@@ -348,7 +349,7 @@ Module modGetMatchDetail
                             New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = home, .attributes = modGetCompetitor.GetCompetitorAttributes(home, Nothing, Nothing)},
                             New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = away, .attributes = modGetCompetitor.GetCompetitorAttributes(away, Nothing, Nothing)},
                             New cls_JSON_Matchconfiguration.JSON_MatchConfiguration With {.type = "match-configurations", .id = lftclassround, .attributes = modGetMatchConfiguration.GetMatchconfigurationAttributes(lftclassround, Nothing, Nothing)},
-                            New cls_JSON_Event.JSON_Event With {.type = "events", .id = rsMatches("GUID_poule").ToString, .attributes = modGetEvent.GetEventAttributes(rsMatches("GUID_poule").ToString, Nothing, Nothing)},
+                            New cls_JSON_Event.JSON_Event With {.type = "events", .id = rsMatches("GUID_poule").ToString, .attributes = modGetEvent.GetEventAttributes(rsMatches("dln").ToString, Nothing, Nothing)},
                             New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = home, .attributes = modGetParticipant.GetParticipantAttributes(home, Nothing, Nothing)},
                             New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = away, .attributes = modGetParticipant.GetParticipantAttributes(away, Nothing, Nothing)}
                             }
@@ -380,9 +381,6 @@ Module modGetMatchDetail
             Exit Function
 
         Catch ex As Exception
-            ' MsgBox shows a modal box on the server form, and this request waits until it is
-            ' dismissed before logging.
-            MsgBox(ex.GetBaseException, MsgBoxStyle.OkOnly)
             LogError("WT protocol Matches" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
             Return Nothing
         End Try

@@ -13,7 +13,7 @@ Module modGetMatches
 		' transform the data in the rawcommand Into a variable containing the fields which needs To be converted 
 		Dim strsql As String = ""
 		Dim CurrentDay As String = ""
-		Dim CurrentDate As DateTime
+		Dim CurrentDate As DateTime = SpeelDatum
 
 		Dim alActions As New List(Of Date)
 		Dim ad As OleDbDataReader
@@ -25,8 +25,8 @@ Module modGetMatches
 		Dim daedoReader As OleDbDataReader
 
 		Try
-			' A bare number selects one match without a day, so the query falls back to the date
-			' chosen in cmbDatum.
+			' A bare number selects one match without a day, so the query and the start times fall
+			' back to the date chosen in cmbDatum.
 			If IsNumeric(Addinfo) Then
 				MatchnoStr = Addinfo
 				CurrentDay = ""
@@ -57,16 +57,20 @@ Module modGetMatches
 		daedoReader.Close()
 
 		If CurrentDay <> "" Then
-			CurrentDate = alActions.Item(CInt(CurrentDay) - 1)
+			Try
+				CurrentDate = alActions.Item(CInt(CurrentDay) - 1)
+			Catch ex As Exception
+				Return Nothing
+			End Try
 		End If
 
 		Try
-			If filters.Count <> 0 Then
+			If filters IsNot Nothing AndAlso filters.Count <> 0 Then
 				For Each filter As String In filters
-					' Brackets, their URL-encoded forms and the word "filter" are stripped and the
-					' text is lowercased before splitting, e.g. "filter[mat]=3" becomes ("mat",
+					' The text is lowercased, then brackets, their URL-encoded forms and the word
+					' "filter" are stripped before splitting, e.g. "filter[mat]=3" becomes ("mat",
 					' "3").
-					Dim filterpart = Split(LCase(Replace(Replace(Replace(Replace(Replace(filter, "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", "")), "=")
+					Dim filterpart = Split(Replace(Replace(Replace(Replace(Replace(LCase(filter), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
 					'[filter]=[class]="Gevorderd"
 					'[filter]=[rank]="Purple Belt"
 					'[filter]=[penaltyincurred]="false"
@@ -110,15 +114,15 @@ Module modGetMatches
 					If filterpart(0) = "event" Then
 						' Keeps the text after the first "-", appends "Kg" and turns "u" into "-",
 						' e.g. "x-u58" becomes "-58Kg". It is matched as a substring of fullname,
-						' and the first matching poule is used.
+						' and the first matching poule is used; with none, no match qualifies.
 						Dim filterevent As String = Mid(filterpart(1), InStr(filterpart(1), "-") + 1) & "Kg"
 						filterevent = Replace(filterevent, "u", "-")
 						strsql = "select * from poule_indeling where instr(fullname,?) >0 "
 						Dim eventcommand As New OleDbCommand(strsql, cn)
 						eventcommand.Parameters.AddWithValue("?", filterevent)
 						daedoReader = eventcommand.ExecuteReader
-						daedoReader.Read()
-						Dim Pouledln As String = daedoReader("pouledln")
+						Dim Pouledln As String = ""
+						If daedoReader.Read() Then Pouledln = daedoReader("pouledln")
 						daedoReader.Close()
 
 						filterstr = filterstr & " And dln=?"
@@ -139,7 +143,7 @@ Module modGetMatches
 				Next
 			End If
 
-			If sorting.Count <> 0 Then
+			If sorting IsNot Nothing AndAlso sorting.Count <> 0 Then
 				For Each sort In sorting
 					'sort = [order]=partijstart
 					'sort = [order]=rondenaam
@@ -301,7 +305,7 @@ Module modGetMatches
 						.relationships = New cls_JSON_Relationships.JSON_Match_Relationships With {
 						.homeCompetitor = New cls_JSON_Relationship.JSON_Match_HomeCompetitor_Relationship With {.data = New cls_JSON_Competitor.JSON_CompetitorData With {.type = "competitors", .id = homecompetitor}},
 						.awayCompetitor = New cls_JSON_Relationship.JSON_Match_AwayCompetitor_Relationship With {.data = New cls_JSON_Competitor.JSON_CompetitorData With {.type = "competitors", .id = awaycompetitor}},
-						.event = New cls_JSON_Relationship.JSON_Match_Event_Relationship With {.data = New cls_JSON_Event.JSON_EventData() With {.type = "events", .id = ad("dln").ToString}},
+						.event = New cls_JSON_Relationship.JSON_Match_Event_Relationship With {.data = New cls_JSON_Event.JSON_EventData() With {.type = "events", .id = ad("GUID_poule").ToString}},
 						.matchConfiguration = New cls_JSON_Relationship.JSON_Match_MatchConfiguration_Relationship With {.data = New cls_JSON_Matchconfiguration.JSON_MatchConfigurationData() With {.type = "match-configurations", .id = JSON_MatchConfigurationID}},
 						.refereeAssignment = New cls_JSON_Relationship.JSON_Match_RefereeAssignment_Relationship With {.data = New cls_JSON_RefereeAssignment.JSON_RefereeAssignmentData() With {.type = "match-referee-assignments", .id = JSON_ID}}
 									}
@@ -312,7 +316,7 @@ Module modGetMatches
 						New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = homecompetitor, .attributes = GetCompetitorAttributes(homecompetitor, Nothing, Nothing)},
 						New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = awaycompetitor, .attributes = GetCompetitorAttributes(awaycompetitor, Nothing, Nothing)},
 						New cls_JSON_Matchconfiguration.JSON_MatchConfiguration With {.type = "match-configurations", .id = JSON_MatchConfigurationID, .attributes = GetMatchconfigurationAttributes(JSON_MatchConfigurationID, Nothing, Nothing)},
-						New cls_JSON_Event.JSON_Event With {.type = "events", .id = ad("dln").ToString, .attributes = GetEventAttributes(ad("dln").ToString, Nothing, Nothing)},
+						New cls_JSON_Event.JSON_Event With {.type = "events", .id = ad("GUID_poule").ToString, .attributes = GetEventAttributes(ad("dln").ToString, Nothing, Nothing)},
 						New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = homecompetitor, .attributes = GetParticipantAttributes(homecompetitor, Nothing, Nothing)},
 						New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = awaycompetitor, .attributes = GetParticipantAttributes(awaycompetitor, Nothing, Nothing)}
 							}

@@ -11,7 +11,7 @@ Module modGetMatchresult
         Dim DAG As String = ""
 
         Dim partijcode As String = ""
-        Dim datum As Date
+        Dim datum As Date = SpeelDatum
         Dim DataReader As OleDbDataReader
         Dim DayIndex As New List(Of Date)
         Dim stm As String = ""
@@ -57,19 +57,22 @@ Module modGetMatchresult
         datareader2.Close()
         If DAG <> "" Then
             ' DAG is a 1-based position in the dates of dagen sorted ascending, so day 1 is the
-            ' earliest date. A number above the row count throws here, outside the Try, so the
-            ' error reaches the caller.
-            datum = DayIndex(CInt(DAG) - 1)
+            ' earliest date. A number that is not one of those days returns Nothing.
+            Try
+                datum = DayIndex(CInt(DAG) - 1)
+            Catch ex As Exception
+                Return Nothing
+            End Try
         End If
 
         Try
 
             'get filters
-            If filters.Count <> 0 Then
+            If filters IsNot Nothing AndAlso filters.Count <> 0 Then
 
                 For Each filter As String In filters
                     ' maat, event, phase
-                    Dim words As String() = Split(LCase(Replace(Replace(Replace(Replace(Replace(filter, "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", "")), "=")
+                    Dim words As String() = Split(Replace(Replace(Replace(Replace(Replace(LCase(filter), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
                     If words(0) = "mat" Then
                         sqlwhere &= " and speelveld =?"
                         ' A mat value that is not numeric makes CInt throw, and the outer Catch
@@ -110,10 +113,9 @@ Module modGetMatchresult
                         cmdEvent.Parameters.AddWithValue("@fullname", evt)
                         datareader2 = cmdEvent.ExecuteReader
                         ' Only the first poule whose fullname contains that text is used. With no
-                        ' match, reading pouledln throws, and the outer Catch then returns
-                        ' Nothing.
-                        datareader2.Read()
-                        Dim dln As String = datareader2("pouledln")
+                        ' match, dln stays empty and no match qualifies.
+                        Dim dln As String = ""
+                        If datareader2.Read() Then dln = datareader2("pouledln")
                         datareader2.Close()
                         sqlwhere &= " And dln=?"
                         whereparams.Add(dln)
@@ -134,7 +136,7 @@ Module modGetMatchresult
 
             ' Keys join the ORDER BY in the order they are given, separated by commas. Unknown
             ' keys are ignored.
-            If sorting.Count <> 0 Then
+            If sorting IsNot Nothing AndAlso sorting.Count <> 0 Then
                 For Each sort In sorting
                     If sort = "mat" Then
                         If sqlsort = "" Then
@@ -327,7 +329,7 @@ Module modGetMatchresult
                            New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = competitor1, .attributes = modGetCompetitor.GetCompetitorAttributes(competitor1, Nothing, Nothing)},
                            New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = competitor2, .attributes = modGetCompetitor.GetCompetitorAttributes(competitor2, Nothing, Nothing)},
                            New cls_JSON_Matchconfiguration.JSON_MatchConfiguration With {.type = "match-configurations", .id = Matchconfiguration_id, .attributes = modGetMatchConfiguration.GetMatchconfigurationAttributes(Matchconfiguration_id, Nothing, Nothing)},
-                           New cls_JSON_Event.JSON_Event With {.type = "events", .id = DataReader("GUID_poule").ToString, .attributes = modGetEvent.GetEventAttributes(DataReader("GUID_poule").ToString, Nothing, Nothing)},
+                           New cls_JSON_Event.JSON_Event With {.type = "events", .id = DataReader("GUID_poule").ToString, .attributes = modGetEvent.GetEventAttributes(DataReader("dln").ToString, Nothing, Nothing)},
                            New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = competitor1, .attributes = modGetParticipant.GetParticipantAttributes(competitor1, Nothing, Nothing)},
                            New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = competitor2, .attributes = modGetParticipant.GetParticipantAttributes(competitor2, Nothing, Nothing)}
                         }
@@ -353,6 +355,7 @@ Module modGetMatchresult
         Catch ex As Exception
             ' The message box opens on the server's desktop and waits there until someone closes
             ' it. After that the error is logged and Nothing is returned.
+            If DataReader IsNot Nothing Then DataReader.Close()
             MsgBox(ex.GetBaseException)
             LogError("WT protocol Matches" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
             Return Nothing

@@ -42,6 +42,7 @@ Module modRondenaam
             If rs3.HasRows Then
                 rs3.Read()
                 aantaldln = rs3("aantal")
+                rs3.Close()
                 ' Raised to at least the 'D' slot count, so the size chosen below never falls
                 ' under what the draw already holds.
                 If aantaldln < totaal Then
@@ -193,6 +194,7 @@ Module modRondenaam
                 End If
             Else
                 ' Reached only when the entrant count query returns no row.
+                rs3.Close()
                 Return "Undefined"
             End If
             ' Reached only when no label matched. The function then returns the empty string set
@@ -341,7 +343,7 @@ Module modRondenaam
 
                 If InStr(rondecode, "R1E") Then
                     rn = "Extra 1er tour"
-                ElseIf InStr(rondecode, "R1") Then
+                ElseIf rondecode = "R1" Then
                     rn = "1er tour"
                 ElseIf InStr(rondecode, "R2E") Then
                     rn = "2e 2e tour"
@@ -382,6 +384,7 @@ Module modRondenaam
                 End If
             End If
         End If
+        rs1.Close()
 
         ' rn stays empty when no branch set it.
         maak_ronde_naam = rn

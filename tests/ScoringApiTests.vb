@@ -23,6 +23,11 @@ Public Class ScoringApiTests
         Return items.Select(Function(i) CStr(i("id"))).ToArray()
     End Function
 
+    ''' <summary>The scheduled start of the first match of an answer.</summary>
+    Private Function FirstStart(path As String) As String
+        Return CStr(Json(path)("data")(0)("attributes")("schedule")("scheduledStart"))
+    End Function
+
     <Fact>
     Public Sub StatusHelpEventNameAndAnUnknownPath()
         Assert.Equal("200 Ok", F.HttpGet("/status"))
@@ -41,6 +46,26 @@ Public Class ScoringApiTests
         Assert.Equal("Seniors", CStr(one("attributes")("division")))
         Assert.Equal("FEMALE", CStr(one("attributes")("gender")))
         Assert.Equal("W -57kg", CStr(one("attributes")("weightCategory")))
+        Assert.Equal({"c5af95c1-3358-497e-8e70-d0d8a61f37d1", "2da23506-d5ae-45c2-8b6b-f6dc8d1ad00b", "6a973a4a-d108-4999-8b3d-5970e4e0c88a", "22408ef4-8806-4a62-8b35-7eeb9446b15d"}, Ids(events))
+        Try
+            ' An active category without pools, a division named otherwise, an unset tournament type.
+            F.Scalar("insert into leeftijdcategorien (id, omschrijving, actief, measurement) values (7, 'Veterans', 1, 0)")
+            F.Scalar("update leeftijdcategorien set omschrijving='Masters' where id=5")
+            F.Scalar("update toernooiTKW set WT_Toernooitype=-1")
+            Dim answers = Threading.Tasks.Task.Run(Function() {F.HttpGet("/events"), F.HttpGet("/matches/101")})
+            Dim boxes = ""
+            Do Until answers.Wait(5000)
+                boxes &= F.CloseMessageBox()
+            Loop
+            Assert.Equal("", boxes)
+            Assert.StartsWith("{", answers.Result(1))
+            Dim names = JObject.Parse(answers.Result(0).Substring(0, answers.Result(0).Length - 8))("data").Select(Function(e) CStr(e("attributes")("name")))
+            Assert.Equal({"Boys -45kg", "Girls -44kg", "Men -55kg", "Women -57kg"}, names)
+        Finally
+            F.Scalar("delete from leeftijdcategorien where id=7")
+            F.Scalar("update leeftijdcategorien set omschrijving='Seniors' where id=5")
+            F.Scalar("update toernooiTKW set WT_Toernooitype=0")
+        End Try
     End Sub
 
     <Fact>
@@ -86,6 +111,8 @@ Public Class ScoringApiTests
         Assert.Equal("1:30", CStr(config("attributes")("timing")("round")))
         Assert.Contains(included, Function(i) CStr(i("type")) = "match-referee-assignments" AndAlso CStr(i("id")) = "102")
         Assert.Contains(included, Function(i) CStr(i("id")) = "NED-2341" AndAlso CStr(i("attributes")("tvName")) = "Daan de Vries")
+        Assert.Equal("c5af95c1-3358-497e-8e70-d0d8a61f37d1", CStr(matches("data")(0)("relationships")("event")("data")("id")))
+        Assert.Contains(included, Function(i) CStr(i("id")) = "c5af95c1-3358-497e-8e70-d0d8a61f37d1" AndAlso CStr(i("attributes")("name")) = "Boys -45kg")
 
         Assert.Equal({"201", "202", "203"}, Ids(Json("/matches?filter[mat]=2")("data")))
         Assert.Equal({"201", "202", "203", "101", "102"}, Ids(Json("/matches?sort=-mat")("data")))
@@ -93,6 +120,12 @@ Public Class ScoringApiTests
         Assert.Equal("NED-2402", CStr(dayTwo("relationships")("homeCompetitor")("data")("id")))
         Assert.Equal("ESP-5120", CStr(dayTwo("relationships")("awayCompetitor")("data")("id")))
         Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/matches/999"))
+
+        Assert.Equal("2026-12-15-T09:00:00+02:00", FirstStart("/matches"))
+        Assert.Equal("2026-12-15-T09:20:00+02:00", FirstStart("/matches/102"))
+        Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/matches/day9-101"))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/matches?filter[event]=m-u99"))
+        Assert.Equal({"201", "202", "203"}, Ids(Json("/matches?filter%5Bmat%5D=2")("data")))
     End Sub
 
     <Fact>
@@ -103,6 +136,11 @@ Public Class ScoringApiTests
         Assert.Equal("LOSS", CStr(match("result")("awayType")))
         Assert.Equal({17, 5}, {CInt(match("score")("home")), CInt(match("score")("away"))})
         Assert.Equal({1, 3}, {CInt(match("penalties")("home")), CInt(match("penalties")("away"))})
+        Assert.Equal("2026-12-15-T09:00:00+02:00", FirstStart("/matches/201/result"))
+        Assert.Equal("Girls -44kg", CStr(Json("/matches/201/result")("included").Single(Function(i) CStr(i("type")) = "events")("attributes")("name")))
+        Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/matches/day9-201/result"))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/matches/201/result?filter[event]=m-u99"))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/matches/201/result?filter%5Bmat%5D=1"))
     End Sub
 
     <Fact>
@@ -111,6 +149,11 @@ Public Class ScoringApiTests
         Assert.Equal("202", CStr(match("attributes")("number")))
         Assert.Equal({9, 11}, {CInt(match("attributes")("score")("home")), CInt(match("attributes")("score")("away"))})
         Assert.Equal("BEL-1213", CStr(match("relationships")("homeCompetitor")("data")("id")))
+        Assert.Equal("2026-12-15-T09:20:00+02:00", FirstStart("/matches/202/actions"))
+        Assert.Equal("Girls -44kg", CStr(Json("/matches/202/actions")("included").Single(Function(i) CStr(i("type")) = "events")("attributes")("name")))
+        Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/matches/day9-202/actions"))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/matches/202/actions?filter[event]=m-u99"))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/matches/202/actions?filter%5Bmat%5D=1"))
     End Sub
 
     <Fact>
@@ -119,6 +162,17 @@ Public Class ScoringApiTests
         Assert.Equal({7, 2}, {CInt(match("IntermediateResult1")("scorehome")), CInt(match("IntermediateResult1")("scoreaway"))})
         Assert.Equal("R-PTG", CStr(match("IntermediateResult3")("decision")))
         Assert.Equal(17, CInt(match("IntermediateResult3")("scorehome")))
+        Assert.Equal("2026-12-15-T09:00:00+02:00", FirstStart("/resultdetail/201"))
+        Assert.Equal("Girls -44kg", CStr(Json("/resultdetail/201")("included").Single(Function(i) CStr(i("type")) = "events")("attributes")("name")))
+        Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/resultdetail/day9-201"))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/resultdetail/201?filter[event]=m-u99"))
+        Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/resultdetail/201?filter%5Bmat%5D=1"))
+        Try
+            F.Scalar("update toernooiindex set uitslag='7-5' where volgnummer=5")
+            Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/resultdetail/201"))
+        Finally
+            F.Scalar("update toernooiindex set uitslag='17-05' where volgnummer=5")
+        End Try
     End Sub
 
     <Fact>
