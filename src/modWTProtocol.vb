@@ -68,6 +68,8 @@ Module modWTProtocol
             ' Day numbers count from 1 into the dagen dates in ascending order. This runs outside
             ' any Try, so a day past the end of the list, or a non-digit, raises to the caller.
             strongsd = pongsets(CInt(ping) - 1)
+        Else
+            strongsd = SpeelDatum
         End If
         'einde begindatum speelronde bepalen
 
@@ -446,9 +448,8 @@ Module modWTProtocol
 
                         Dim includedtmp As String = "," & firstvar & "included" & firstvar & ":["
                         datahold = datahold & includedtmp
-                        ' This flag stops the first include item of the first row from getting a
-                        ' leading comma. It turns False once a home competitor is written and
-                        ' stays False for all later rows.
+                        ' The comma before an include item depends on retrieved, the number of
+                        ' items already written for the row, whichever includes are asked for.
                         includedeliminatecomma = True
 
                         Dim fllcnt As Integer = 0
@@ -468,6 +469,7 @@ Module modWTProtocol
                                 ' Include names match as lowercase substrings, so "Event" and
                                 ' "events" both select the event include.
                                 If (InStr(LCase(include), "homecompetitor")) Then
+                                    If retrieved > 0 Then datahold = datahold & ","
                                     jsonstr = IIf(results.Item("gal1").ToString.Length >= 4, results.Item("gal1").ToString, "TP_" & results.Item("startnummer1").ToString)
                                     ' nodataheader True returns the bare resource without the
                                     ' {"data":[ wrapper. noRelations True leaves out its
@@ -477,7 +479,7 @@ Module modWTProtocol
                                     includedeliminatecomma = False
                                 End If
                                 If ((InStr(LCase(include), "awaycompetitor"))) Then
-                                    If includedeliminatecomma = False Then datahold = datahold & ","
+                                    If retrieved > 0 Then datahold = datahold & ","
                                     jsonstr = IIf(results.Item("gal2").ToString.Length >= 4, results.Item("gal2").ToString, "TP_" & results.Item("startnummer2").ToString)
                                     ' The away competitor is included with its relationships,
                                     ' unlike the home competitor.
@@ -486,7 +488,7 @@ Module modWTProtocol
                                 End If
 
                                 If (InStr(LCase(include), "matchconfiguration")) <> 0 Then
-                                    If includedeliminatecomma = False Then datahold = datahold & ","
+                                    If retrieved > 0 Then datahold = datahold & ","
                                     'als ronde QF/SF >> F/HF
                                     Dim poulestr As String = results.Item("rondenaam").ToString
                                     Dim roundguid As String = ""
@@ -507,7 +509,7 @@ Module modWTProtocol
                                 End If
 
                                 If ((InStr(LCase(include), "event"))) Then
-                                    If includedeliminatecomma = False Then datahold = datahold & ","
+                                    If retrieved > 0 Then datahold = datahold & ","
 
                                     ' UseAsInclude closes the event object right after its
                                     ' attributes. noRelations True makes sure nothing follows it.
@@ -828,7 +830,7 @@ Module modWTProtocol
                 sql = "select top 1 startnummer,naam_in_Toernooi,toernooideelnemers.naam as lastname,roepnaam,geboortedatum,geslacht,GAL,landnaam,afkorting from ((toernooideelnemers left join verenigingen on verenigingen.verenigingsnummer=toernooideelnemers.verenigingsnummer) left join landen on landen.landcode=verenigingen.landcode) "
                 If InStr(Addinfo, "-") > 0 Then
                     sql = sql & "where GAL='" & Replace(Addinfo, "'", "''") & "'"  'ofwel gal ofwel startnummer
-                Else
+                ElseIf Not Addinfo = "" Then
                     sql = sql & "where startnummer=" & CLng(Addinfo.Substring(3))
                 End If
                 results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
@@ -859,7 +861,7 @@ Module modWTProtocol
                     ' geslacht 0 is male and every other value female. WTProtocol_Events uses the
                     ' same rule.
                     participantjason.gender = IIf(results.Item("geslacht") = 0, "MALE", "FEMALE")
-                    If Not IsNothing(results.Item("geboortedatum")) Then
+                    If Not IsDBNull(results.Item("geboortedatum")) Then
                         participantjason.birthDate = Format(results.Item("geboortedatum"), "yyyy-MM-dd")
                     Else
                         participantjason.birthDate = "1900-01-01"
@@ -920,7 +922,7 @@ Module modWTProtocol
 
                 results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
 
-                Dim jsoncodedata As String = "{" & firstvar & "data" & firstvar & ":[{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar &
+                Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar &
                         "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
                 Dim orgguid As String = firstvar & "organization" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "organizations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
                 Dim officialjson As New JSON_Participant
@@ -1061,7 +1063,8 @@ Module modWTProtocol
 
             Do Until results.Read = False
 
-                If firstrecord = False Then event1 = event1 & ","
+                ' A row without a poule has no geslacht and is skipped, so it gets no comma.
+                If firstrecord = False And Not IsDBNull(results.Item("geslacht")) Then event1 = event1 & ","
                 videospoules = ""
                 event1rel = ""
                 'videoref naar wijst naar de medailles - medalWinners
@@ -1194,7 +1197,7 @@ Module modWTProtocol
 
                 End If
 
-                firstrecord = False
+                If Not IsDBNull(results.Item("geslacht")) Then firstrecord = False
             Loop
             results.Close()
             '============================================================================================================
@@ -1207,7 +1210,9 @@ Module modWTProtocol
             If Not IsNothing(includes) Then
                 If Not includes.Count = 0 Then
 
-                    Dim includedtmp As String = "," & firstvar & "included" & firstvar & ":["
+                    ' The data array is closed before "included". dataheaderend at the end closes
+                    ' "included" and the document, so includedclose stays empty.
+                    Dim includedtmp As String = "]," & firstvar & "included" & firstvar & ":["
                     event1 = event1 & includedtmp
                     Dim fllcnt As Integer = 0
 
@@ -1216,11 +1221,11 @@ Module modWTProtocol
                     results = New OleDb.OleDbCommand(sql, cn).ExecuteReader
                     Do Until results.Read = False
                         Dim retrieved As Integer = 0
-                        If fllcnt > 0 Then
+                        If fllcnt > 0 And Not IsDBNull(results.Item("geslacht")) Then
                             event1 = event1 & ","
                         End If
                         For Each include In includes
-                            If InStr(LCase(include), "medalWinners") Then
+                            If InStr(LCase(include), "medalwinners") > 0 And Not IsDBNull(results.Item("geslacht")) Then
                                 Dim eventid As String = ""
                                 ' This rebuilds the event name. It must give the same text as
                                 ' event2.name above, because it becomes the medal winners' id
@@ -1244,10 +1249,10 @@ Module modWTProtocol
                             '============================================================================================================
                             '============================================================================================================
                         Next
-                        fllcnt = fllcnt + 1
+                        fllcnt = fllcnt + retrieved
                     Loop
                     results.Close()
-                    Dim includedclose As String = "]"
+                    Dim includedclose As String = ""
                     event1 = event1 & includedclose
 
                 End If
@@ -1662,19 +1667,21 @@ Module modWTProtocol
                     medalw1.position = 1
                     medalw1.medalType = "GOLD"
                 ElseIf x = 2 Then
-                    medalw1.position = 1
+                    medalw1.position = 2
                     medalw1.medalType = "SILVER"
                 ElseIf x = 3 Then
-                    medalw1.position = 1
+                    medalw1.position = 3
                     medalw1.medalType = "BRONZE"
                 ElseIf x = 4 Then
-                    medalw1.position = 1
+                    medalw1.position = 3
                     medalw1.medalType = "BRONZE"
                 End If
 
                 Dim tmpstr As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.medalWinner = medalw1}, Formatting.None)
                 Dim substr As String = "\{.*?\:(.*})\}"
-                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value
+                ' The extra "}" closes the medal winner resource, as the relations string below
+                ' stays empty.
+                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
                 contesteej = Replace(eventmatchdata, "|JSONDATA|", tmpstr)
                 ' Ids are Addinfo plus the medal type, e.g. "Men -58kg_GOLD".
                 contesteej = Replace(contesteej, "|ID|", Addinfo & "_" & medalw1.medalType) 'strip player_start_nummer
