@@ -85,10 +85,10 @@ Module modWTProtocol
                 For Each strSubstitul In Filters
                     Dim filterparams() As String
 
-                    ' Removes brackets, the lowercase encoded forms %5b and %5d, and the word
+                    ' Lowercases, then removes brackets, the encoded forms %5b and %5d, and the word
                     ' "filter", then splits on "=". So "filter[mat]=3" becomes {"mat", "3"}. An
                     ' entry without "=" makes filterparams(1) throw.
-                    filterparams = Split(LCase(Replace(Replace(Replace(Replace(Replace(strSubstitul, "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", "")), "=")
+                    filterparams = Split(Replace(Replace(Replace(Replace(Replace(LCase(strSubstitul), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
                     ' CLng throws on a non-numeric mat value, and the catch below handles it. The
                     ' number goes into the SQL unquoted.
                     If filterparams(0) = "mat" Then filtersql = filtersql & " and speelveld =" & CLng(filterparams(1))
