@@ -164,8 +164,12 @@ Partial Public Class WS_Main
                 ' gives "tn-12.mdb". This assumes ids from 0 to 99.
                 toernooi_database = tkw_data_dir & "tn-" & (toernooiid + 100).ToString.Substring(1, 2) & ".mdb"
                 ' Both queries that follow run on cn, so the tournament file has to be opened
-                ' before them.
-                open_database_main(toernooi_database)
+                ' before them. Without it, no day and no group can be chosen.
+                If Not open_database_main(toernooi_database) Then
+                    cmbDatum.Items.Clear()
+                    cmbCategorie.Items.Clear()
+                    Exit Sub
+                End If
 
                 cmd = New OleDbCommand("Select * from toernooiTKW", cn)
                 rs = cmd.ExecuteReader

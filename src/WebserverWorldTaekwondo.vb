@@ -821,9 +821,7 @@ Module WebserverWorldTaekwondo
             Dim clientip As String = context.Request.RemoteEndPoint.ToString
 
             ' The whole body, however long it is and in however many parts it arrives.
-            Using bodyReader As New StreamReader(context.Request.InputStream, Encoding.UTF8)
-                receivedata = bodyReader.ReadToEnd().Replace(Chr(0), "")
-            End Using
+            receivedata = New StreamReader(context.Request.InputStream, Encoding.UTF8).ReadToEnd().Replace(Chr(0), "")
 
             Dim bytestring As Byte() = System.Text.Encoding.ASCII.GetBytes(extramessage & "/" & receivedata & vbCrLf & vbCrLf)
 

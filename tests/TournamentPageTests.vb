@@ -32,6 +32,11 @@ Public Class TournamentPageTests
              End Sub)
         Assert.Equal({"15/12/2026", "16/12/2026"}, F.Ui(Function() ItemTexts(F.Main.cmbDatum)))
         Assert.Equal({"Cadets/Juniors", "Seniors"}, F.Ui(Function() ItemTexts(F.Main.cmbCategorie)))
+
+        ' A tournament of the list whose file is not in the folder.
+        F.Main.BeginInvoke(Sub() F.Main.cmbToernooi.SelectedIndex = 1)
+        Assert.Contains("tn-02.mdb", F.CloseMessageBox())
+        Assert.True(ProgramFixture.WaitFor(Function() F.Ui(Function() F.Main.cmbDatum.Items.Count = 0 AndAlso F.Main.cmbCategorie.Items.Count = 0)))
         F.OpenSample()
     End Sub
 
