@@ -299,10 +299,8 @@ Module modGetMatchActions
                 Return CleanUpJSON(JSCON_DATA)
             End If
         Catch ex As Exception
-            ' Any failure shows a message box, logs the base exception and returns Nothing instead
-            ' of a status text.
+            ' Any failure logs the base exception and returns Nothing instead of a status text.
             If drMatch IsNot Nothing Then drMatch.Close()
-            MsgBox(ex.GetBaseException)
             LogError("WT protocol Matches" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
             Return Nothing
         End Try

@@ -348,8 +348,7 @@ Module modGetMatches
 
 			Return cleanUpjson(JSON_Container)
 		Catch ex As Exception
-			' Any failure shows a message box, is logged and makes the function return Nothing.
-			MsgBox(ex.GetBaseException)
+			' Any failure is logged and makes the function return Nothing.
 			LogError("WT protocol Matches" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
 			Return Nothing
 		End Try

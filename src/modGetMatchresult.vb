@@ -353,10 +353,8 @@ Module modGetMatchresult
 
             Return CleanUpJSON(Json_Matches)
         Catch ex As Exception
-            ' The message box opens on the server's desktop and waits there until someone closes
-            ' it. After that the error is logged and Nothing is returned.
+            ' The error is logged and Nothing is returned.
             If DataReader IsNot Nothing Then DataReader.Close()
-            MsgBox(ex.GetBaseException)
             LogError("WT protocol Matches" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
             Return Nothing
         End Try

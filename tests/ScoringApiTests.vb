@@ -168,8 +168,11 @@ Public Class ScoringApiTests
         Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/resultdetail/201?filter[event]=m-u99"))
         Assert.Equal("204 No Content" & vbCrLf & "200 Ok", F.HttpGet("/resultdetail/201?filter%5Bmat%5D=1"))
         Try
+            ' A short score text: each request logs the error and answers without data.
             F.Scalar("update toernooiindex set uitslag='7-5' where volgnummer=5")
             Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/resultdetail/201"))
+            Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/matches/201/result"))
+            Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/matches/201/actions"))
         Finally
             F.Scalar("update toernooiindex set uitslag='17-05' where volgnummer=5")
         End Try
