@@ -113,8 +113,9 @@ Module modGetEvent
 
             Return CleanUpJSON(document)
         Catch ex As Exception
-            ' Any failure, including an empty toernooitkw table, returns Nothing.
+            ' Any failure, including an empty toernooitkw table, is logged and returns Nothing.
             If drXp IsNot Nothing Then drXp.Close()
+            LogError("WT protocol Events" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
             Return Nothing
         End Try
 
