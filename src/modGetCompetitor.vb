@@ -52,12 +52,15 @@ Module modGetCompetitor
 
             While dbRead.Read
 
-                ' The id follows the form of the lookup key, so a key without a dash leaves compid
-                ' empty.
+                ' The id follows the form of the lookup key. A key without a dash takes the GAL, or
+                ' TPL- plus the start number when the GAL is shorter than 4 characters, as the
+                ' matches do.
                 If addinfo.Contains("TPL-") Then
                     compid = "TPL-" & dbRead.Item("Startnummer").ToString
                 ElseIf addinfo.Contains("-") Then
                     compid = CStr(dbRead.Item("GAL"))
+                Else
+                    compid = IIf(dbRead.Item("GAL").ToString.Length >= 4, dbRead.Item("GAL").ToString, "TPL-" & dbRead.Item("Startnummer"))
                 End If
 
 
@@ -70,13 +73,12 @@ Module modGetCompetitor
                     cmdSeed.Parameters.AddWithValue("?", dbRead.Item("startnummer"))
                     dbreadCompetitor = cmdSeed.ExecuteReader()
 
-                    ' Only the first row is used. If there is none, reading Plaatsing below throws
-                    ' and the whole call returns Nothing.
+                    ' Only the first row is used. If there is none, no seed is sent.
                     dbreadCompetitor.Read()
                 End If
 
                 ' A placement of 99 is sent as no seed, and so is an athlete with no event.
-                Dim rSeed As String = If(Not IsDBNull(dbRead.Item("onderdeel_1")), IIf(dbreadCompetitor.Item("Plaatsing") <> "99", dbreadCompetitor.Item("Plaatsing"), Nothing), Nothing)
+                Dim rSeed As String = If(Not IsDBNull(dbRead.Item("onderdeel_1")) AndAlso dbreadCompetitor.HasRows, IIf(dbreadCompetitor.Item("Plaatsing") <> "99", dbreadCompetitor.Item("Plaatsing"), Nothing), Nothing)
 
                 Dim jsonData As New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = compid}
                 Dim jsonAtt As cls_JSON_Competitor.JSON_Competitor = jsonData
@@ -91,7 +93,7 @@ Module modGetCompetitor
                     .scoreboardName = dbRead("lastname") & Space(1) & UCase(Left(CStr(dbRead("roepnaam")), 1)) & ".",
                     .rank = IIf(IsDBNull(dbRead.Item("WTFRankingOrder")), Nothing, dbRead.Item("WTFRankingOrder")),
                     .seed = rSeed,
-                    .country = dbRead.Item("afk")}
+                    .country = dbRead.Item("afk").ToString}
 
                 jsonAtt.relationships = New cls_JSON_Relationships.JSON_Competitor_Relationships With {
                     .organization = New cls_JSON_Relationship.JSON_Competitor_Organization_Relationship With {
@@ -101,8 +103,8 @@ Module modGetCompetitor
                     .data = New cls_JSON_Event.JSON_EventData With {.type = "events", .id = CStr(dbRead.Item("onderdeel_1"))}}
 
                 Dim InclOrg As New List(Of Object) From {
-                    New cls_JSON_Organization.JSON_Organization With {.type = "organizations", .id = "ORG_" & compid, .attributes = GetOrganizationAttributes("ORG_" & addinfo.ToString, "ATHLETE")},
-                    New cls_JSON_Event.JSON_Event With {.type = "events", .id = compid, .attributes = GetEventAttributes(dbRead.Item("onderdeel_1").ToString, Nothing, Nothing)}}
+                    New cls_JSON_Organization.JSON_Organization With {.type = "organizations", .id = "ORG_" & compid, .attributes = GetOrganizationAttributes("ORG_" & compid, "ATHLETE")},
+                    New cls_JSON_Event.JSON_Event With {.type = "events", .id = dbRead.Item("onderdeel_1").ToString, .attributes = GetEventAttributes(dbRead.Item("onderdeel_1").ToString, Nothing, Nothing)}}
 
                 DataList.Add(jsonData)
                 json.data = DataList
@@ -183,13 +185,13 @@ Module modGetCompetitor
                 jsonAtt.scoreboardName = dbRead("lastname") & Space(1) & UCase(Left(CStr(dbRead("roepnaam")), 1)) & "."
                 jsonAtt.rank = IIf(IsDBNull(dbRead.Item("WTFRankingOrder")), Nothing, dbRead.Item("WTFRankingOrder"))
                 ' Seed is read only when the event table was queried for this row.
-                If Not IsDBNull(dbRead.Item("onderdeel_1")) Then
+                If Not IsDBNull(dbRead.Item("onderdeel_1")) AndAlso dbreadCompetitor.HasRows Then
                     jsonAtt.seed = IIf(dbreadCompetitor.Item("Plaatsing") <> "99", dbreadCompetitor.Item("Plaatsing"), Nothing)
                 Else
                     jsonAtt.seed = Nothing
                 End If
 
-                jsonAtt.country = dbRead.Item("afk")
+                jsonAtt.country = dbRead.Item("afk").ToString
 
                 If dbreadCompetitor IsNot Nothing Then
                     dbreadCompetitor.Close()

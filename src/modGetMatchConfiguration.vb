@@ -9,7 +9,7 @@ Module modGetMatchConfiguration
     ''' </summary>
     Public Function GetMatchconfigurationAttributes(Addinfo As String, Optional filters As List(Of String) = Nothing, Optional includes As List(Of String) = Nothing) As cls_JSON_Matchconfiguration.JSON_MatchConfigurationAttributes
         Dim oSQL As String = ""
-        Dim oDBRead As OleDbDataReader
+        Dim oDBRead As OleDbDataReader = Nothing
         Dim partij_info As String = ""
         Dim datumfilter As String = ""
         Dim add_info_volgorde As Integer = 0
@@ -198,12 +198,12 @@ Module modGetMatchConfiguration
                         ElseIf add_info_volgorde = 2 Or add_info_volgorde = 3 Then
                             If Not IsDBNull(oDBRead.Item("UsePTG_SFF")) Then
                                 If oDBRead.Item("UsePTG_SFF") = 1 Then
-                                    oMatchconfiguration.maxDifference = oDBRead.Item("PTG")
+                                    oMatchconfiguration.maxDifference = CInt(IIf(IsDBNull(oDBRead.Item("PTG")), 0, oDBRead.Item("PTG")))
                                 Else
                                     oMatchconfiguration.maxDifference = 99
                                 End If
                             Else
-                                oMatchconfiguration.maxDifference = oDBRead.Item("PTG")
+                                oMatchconfiguration.maxDifference = CInt(IIf(IsDBNull(oDBRead.Item("PTG")), 0, oDBRead.Item("PTG")))
                             End If
                         End If
                     Else
@@ -213,12 +213,12 @@ Module modGetMatchConfiguration
                         ElseIf add_info_volgorde = 2 Or add_info_volgorde = 3 Then
                             If Not IsDBNull(oDBRead.Item("UsePTG_SFF")) Then
                                 If oDBRead.Item("UsePTG_SFF") = 1 Then
-                                    oMatchconfiguration.maxDifference = oDBRead.Item("PTG")
+                                    oMatchconfiguration.maxDifference = value
                                 Else
                                     oMatchconfiguration.maxDifference = 99
                                 End If
                             Else
-                                oMatchconfiguration.maxDifference = oDBRead.Item("PTG")
+                                oMatchconfiguration.maxDifference = value
                             End If
                         End If
                     End If
@@ -238,6 +238,8 @@ Module modGetMatchConfiguration
             MsgBox(GetExceptionInfo(ex))
             LogError("WT Protocol Match configuration" & vbCrLf & vbCrLf & ex.Message)
             Return Nothing
+        Finally
+            If oDBRead IsNot Nothing Then oDBRead.Close()
         End Try
     End Function
 

@@ -9,22 +9,22 @@ Module modGetMedalWinners
             ' This always builds exactly four entries in the order gold, silver, bronze, bronze.
             ' Addinfo, Filters, includes and both flags are never read.
             Do
-                Dim Medalwinner As New cls_JSON_Medalwinners.JSON_MedalWinner
+                Dim Medalwinner As New cls_JSON_Medalwinners.JSON_MedalWinner With {.attributes = New cls_JSON_Medalwinners.JSON_MedalWinnerAttributes}
                 If index = 1 Then
                     ' First item == gold == Rank 1
                     Medalwinner.attributes.position = 1
                     Medalwinner.attributes.medalType = "GOLD"
                 ElseIf index = 2 Then
                     ' Second item == silver
-                    Medalwinner.attributes.position = 1
+                    Medalwinner.attributes.position = 2
                     Medalwinner.attributes.medalType = "SILVER"
                 ElseIf index = 3 Then
                     ' Thirds == Two items == Bronze
-                    Medalwinner.attributes.position = 1
+                    Medalwinner.attributes.position = 3
                     Medalwinner.attributes.medalType = "BRONZE"
                 ElseIf index = 4 Then
                     ' Second bronze
-                    Medalwinner.attributes.position = 1
+                    Medalwinner.attributes.position = 3
                     Medalwinner.attributes.medalType = "BRONZE"
                 End If
                 Medalwinners.Add(Medalwinner)

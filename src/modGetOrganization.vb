@@ -35,7 +35,7 @@ Module modGetOrganization
 
         Dim JSON_included As New List(Of Object)
 
-        If filters.Count <> 0 Then
+        If filters IsNot Nothing AndAlso filters.Count <> 0 Then
             For Each item In filters
                 Dim d() As String
                 ' A filter such as "filter[role]=COACH" loses its brackets and the word "filter",
@@ -64,11 +64,12 @@ Module modGetOrganization
                     left join verenigingen VE on VE.verenigingsnummer=TD.verenigingsnummer) 
                     left join landen LA on LA.landcode=VE.landcode order by VE.naam asc")
             ElseIf Not Addinfo = "" Then
-                ' Substring(4) drops a four-character prefix, so "ORG_34" gives 34. CLng needs a
-                ' numeric remainder, or the Catch below returns Nothing.
+                ' Mid(Addinfo, 5) drops a four-character prefix, so "ORG_34" gives 34. A remainder
+                ' that is not numeric looks up start number 0, which matches no one, so the GAL,
+                ' GOL and club lookups below follow.
                 rd = OpenReader("Select VE.verenigingsnummer,VE.naam as vNaam,afkorting from (toernooideelnemers TD
                     left join verenigingen VE on VE.verenigingsnummer=TD.verenigingsnummer) 
-                    left join landen LA on LA.landcode=VE.landcode where startnummer=?", CLng(Addinfo.Substring(4)))
+                    left join landen LA on LA.landcode=VE.landcode where startnummer=?", If(IsNumeric(Mid(Addinfo, 5)), CLng(Mid(Addinfo, 5)), 0))
                 'try to retrieve event using galnummer
                 If Not rd.HasRows Then
                     ' Each reader is closed before the next lookup because the connection allows
@@ -98,6 +99,7 @@ Module modGetOrganization
             End If
 
             If Not rd.HasRows Then
+                rd.Close()
                 Return Nothing
             End If
 
@@ -168,7 +170,7 @@ Module modGetOrganization
             ElseIf Role = "" Then
                 'return all countries
 
-                qry = "Select distinct verenigingsnummer,verenigingen.naam as vNaam,afkorting from (toernooideelnemers
+                qry = "Select distinct verenigingen.verenigingsnummer,verenigingen.naam as vNaam,afkorting from (toernooideelnemers
                     left join verenigingen on verenigingen.verenigingsnummer=toernooideelnemers.verenigingsnummer) 
                     left join landen on landen.landcode=verenigingen.landcode order by verenigingen.naam asc"
 
@@ -185,8 +187,8 @@ Module modGetOrganization
             ' wins.
             With rd
                 While .Read
-                    JSON_class_organizationattributes.country = rd.Item("afkorting")
-                    JSON_class_organizationattributes.name = rd.Item("vNaam")
+                    JSON_class_organizationattributes.country = rd.Item("afkorting").ToString
+                    JSON_class_organizationattributes.name = rd.Item("vNaam").ToString
                 End While
             End With
             rd.Close()

@@ -20,7 +20,7 @@ Module modGetParticipant
     ''' </summary>
     Function GetParticipant(Addinfo As String, Optional filters As List(Of String) = Nothing, Optional includes As List(Of String) = Nothing) As String
 
-        Dim rd As OleDbDataReader
+        Dim rd As OleDbDataReader = Nothing
         Dim qry As String = ""
         Dim Role As String = ""
         Dim requestedID As String = ""
@@ -45,12 +45,12 @@ Module modGetParticipant
             ' A hit in toernooideelnemers makes the participant an athlete. Otherwise a hit in
             ' foto_officials by GOL makes them a coach. Role stays empty when neither table
             ' matches.
-            rd = OpenReader(qry, qryParams.ToArray)
-            If rd.HasRows Then
+            If qry <> "" Then rd = OpenReader(qry, qryParams.ToArray)
+            If qry <> "" AndAlso rd.HasRows Then
                 Role = "ATHLETE"
                 rd.Close()
             Else
-                rd.Close()
+                If qry <> "" Then rd.Close()
                 qry = "select * from foto_officials where GOL=?"
                 rd = OpenReader(qry, Addinfo)
                 If rd.HasRows Then
@@ -62,7 +62,7 @@ Module modGetParticipant
 
         ' Filters are applied after the lookup, so filter[role]=... replaces the role found from
         ' Addinfo.
-        If filters.Count <> 0 Then
+        If filters IsNot Nothing AndAlso filters.Count <> 0 Then
             For Each item In filters
                 Dim d() As String
                 d = Split(Replace(Replace(Replace(item, "]", ""), "[", ""), "filter", ""), "=")
@@ -76,6 +76,7 @@ Module modGetParticipant
 
         ' With this default in place, includes is never empty below, so the organization objects
         ' are always returned.
+        If includes Is Nothing Then includes = New List(Of String)
         If includes.Count = 0 Then
             includes.Add("organizations")
         End If
@@ -106,6 +107,7 @@ Module modGetParticipant
                 rd = OpenReader(qry, qryParams.ToArray)
                 'Case where nothing available
                 If rd.HasRows = False Then
+                    rd.Close()
                     Return Nothing
                 End If
                 'case when more than 1 athletes are found for a given license number
@@ -122,11 +124,14 @@ Module modGetParticipant
                     End If
 
                     ' The id keeps the form it was requested in: TPL- plus the start number, or
-                    ' the GAL.
+                    ' the GAL. A listing takes the GAL, or TPL- plus the start number when the GAL
+                    ' is shorter than 4 characters, as the matches do.
                     If Addinfo.Contains("TPL-") Then
                         requestedID = "TPL-" & rd.Item("Startnummer").ToString
                     ElseIf Addinfo.Contains("-") Then
                         requestedID = rd.Item("GAL")
+                    Else
+                        requestedID = IIf(rd.Item("GAL").ToString.Length >= 4, rd.Item("GAL").ToString, "TPL-" & rd.Item("Startnummer"))
                     End If
 
 
@@ -137,7 +142,7 @@ Module modGetParticipant
                         ' tvInitialName is the first-name initial, ". " and the family name cut to
                         ' 12 characters, which leaves 9 characters for the family name. geslacht 0
                         ' maps to MALE and any other value to FEMALE.
-                        .attributes = New cls_JSON_Participant.JSON_ParticipantAttributes With {.licenseNumber = requestedID, .givenName = rd.Item("roepnaam"), .familyName = rd.Item("lastname"), .passportGivenName = rd.Item("roepnaam"), .passportFamilyName = rd.Item("lastname"), .preferredGivenName = rd.Item("roepnaam"), .preferredFamilyName = rd.Item("lastname"), .printName = rd.Item("lastname"), .printInitialName = rd.Item("roepnaam"), .tvName = rd.Item("naam_in_toernooi"), .tvInitialName = Left((UCase(Left(rd.Item("roepnaam"), 1)) & "." & Space(1)) & rd.Item("Lastname"), 12), .scoreboardName = (rd.Item("lastname") & Space(1) & UCase(Left(rd.Item("roepnaam"), 1))) & ".", .gender = IIf(rd.Item("geslacht") = 0, "MALE", "FEMALE"), .birthDate = requestedBirthdate, .mainRole = "ATHLETE", .country = rd.Item("afkorting")}
+                        .attributes = New cls_JSON_Participant.JSON_ParticipantAttributes With {.licenseNumber = requestedID, .givenName = rd.Item("roepnaam"), .familyName = rd.Item("lastname"), .passportGivenName = rd.Item("roepnaam"), .passportFamilyName = rd.Item("lastname"), .preferredGivenName = rd.Item("roepnaam"), .preferredFamilyName = rd.Item("lastname"), .printName = rd.Item("lastname"), .printInitialName = rd.Item("roepnaam"), .tvName = rd.Item("naam_in_toernooi"), .tvInitialName = Left((UCase(Left(rd.Item("roepnaam"), 1)) & "." & Space(1)) & rd.Item("Lastname"), 12), .scoreboardName = (rd.Item("lastname") & Space(1) & UCase(Left(rd.Item("roepnaam"), 1))) & ".", .gender = IIf(rd.Item("geslacht") = 0, "MALE", "FEMALE"), .birthDate = requestedBirthdate, .mainRole = "ATHLETE", .country = rd.Item("afkorting").ToString}
                         'link between athlete and its organization
                         .relationships = New cls_JSON_Relationships.JSON_Participant_Relationships With {.organization = New cls_JSON_Relationship.JSON_Participant_Organization_Relationship With {.data = New cls_JSON_Organization.JSON_OrganizationData With {.type = "organizations", .id = "ORG_" & requestedID}}}
                         'Add organisation object in includes, since we did the link in relationships one line first
@@ -181,9 +186,9 @@ Module modGetParticipant
                     While .Read
                         Dim req_class_participant As New cls_JSON_Participant.JSON_Participant
                         req_class_participant.type = "participants"
-                        req_class_participant.id = Addinfo
+                        req_class_participant.id = rd.Item("GOL")
                         With req_class_participant
-                            .attributes = New cls_JSON_Participant.JSON_ParticipantAttributes With {.licenseNumber = rd.Item("GOL"), .givenName = rd.Item("officialnaam"), .familyName = rd.Item("officialnaam"), .passportGivenName = rd.Item("officialnaam"), .passportFamilyName = rd.Item("officialnaam"), .preferredGivenName = rd.Item("officialnaam"), .preferredFamilyName = rd.Item("officialnaam"), .tvName = rd.Item("officialnaam"), .tvInitialName = rd.Item("officialnaam"), .scoreboardName = rd.Item("officialnaam"), .gender = "M", .birthDate = "1900-01-01", .mainRole = "COACH", .country = rd.Item("afkorting")}
+                            .attributes = New cls_JSON_Participant.JSON_ParticipantAttributes With {.licenseNumber = rd.Item("GOL"), .givenName = rd.Item("officialnaam"), .familyName = rd.Item("officialnaam"), .passportGivenName = rd.Item("officialnaam"), .passportFamilyName = rd.Item("officialnaam"), .preferredGivenName = rd.Item("officialnaam"), .preferredFamilyName = rd.Item("officialnaam"), .tvName = rd.Item("officialnaam"), .tvInitialName = rd.Item("officialnaam"), .scoreboardName = rd.Item("officialnaam"), .gender = "M", .birthDate = "1900-01-01", .mainRole = "COACH", .country = rd.Item("afkorting").ToString}
                             'link between coach and its organization
                             .relationships = New cls_JSON_Relationships.JSON_Participant_Relationships With {.organization = New cls_JSON_Relationship.JSON_Participant_Organization_Relationship With {.data = New cls_JSON_Organization.JSON_OrganizationData With {.type = "organizations", .id = "ORG_" & rd.Item("GOL")}}}
                             'Add organisation object in includes, since we did the link in relationships one line first

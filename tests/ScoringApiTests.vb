@@ -53,17 +53,43 @@ Public Class ScoringApiTests
         Dim coach = Json("/participants/NED-C123")("data")(0)
         Assert.Equal("COACH", CStr(coach("attributes")("mainRole")))
         Assert.Equal("ORG_NED-C123", CStr(coach("relationships")("organization")("data")("id")))
+        Dim all = Json("/participants")
+        Assert.Equal("NED-2341", CStr(all("data")(0)("id")))
+        Assert.Equal("Taekwondo Centrum Amsterdam", CStr(all("included")(0)("attributes")("name")))
+        Assert.Equal("NED-C123", CStr(Json("/participants/?filter[role]=COACH")("data").Single()("id")))
+    End Sub
+
+    ''' <summary>A coach whose GOL has no dash, and an athlete of a club without a country row and without a seed row.</summary>
+    <Fact>
+    Public Sub APlainGolAndAnAthleteWithoutCountryOrSeedRow()
+        F.Scalar("insert into foto_officials (id, officialnaam, GOL, functie, verenigingsnummer) values (2, 'Anna Smit', 'C4711', 14, 2)")
+        F.Scalar("insert into verenigingen (verenigingsnummer, naam, landcode) values (8, 'Club Noord', NULL)")
+        F.Scalar("insert into toernooideelnemers (startnummer, naam, roepnaam, naam_in_toernooi, GAL, geslacht, verenigingsnummer, onderdeel_1) values (90, 'Noord', 'Nina', 'Nina Noord', 'NED-9001', 1, 8, 2)")
+        Try
+            Assert.Equal("COACH", CStr(Json("/participants/C4711")("data").Single()("attributes")("mainRole")))
+            Assert.Equal("Club Noord", CStr(Json("/participants/TPL-90")("included").Single()("attributes")("name")))
+            Dim nina = Json("/competitors/NED-9001")("data").Single()("attributes")
+            Assert.Equal({"", "0"}, {CStr(nina("country")), CStr(nina("seed"))})
+        Finally
+            F.Scalar("delete from foto_officials where id=2")
+            F.Scalar("delete from verenigingen where verenigingsnummer=8")
+            F.Scalar("delete from toernooideelnemers where startnummer=90")
+        End Try
     End Sub
 
     <Fact>
     Public Sub CompetitorsWithRankSeedAndCountry()
-        Assert.Equal(16, Json("/competitors")("data").Count)
+        Dim all = Json("/competitors")
+        Assert.Equal(16, all("data").Count)
+        Assert.Equal("NED-2341", CStr(all("data")(0)("id")))
+        Assert.Equal("Taekwondo Centrum Amsterdam", CStr(all("included")(0)("attributes")("name")))
         Dim emma = Json("/competitors/NED-2402")("data").Single()
         Assert.Equal("Emma Visser", CStr(emma("attributes")("tvName")))
         Assert.Equal(1, CInt(emma("attributes")("seed")))
         Assert.Equal(2, CInt(emma("attributes")("rank")))
         Assert.Equal("NED", CStr(emma("attributes")("country")))
         Assert.Equal("ORG_NED-2402", CStr(emma("relationships")("organization")("data")("id")))
+        Assert.Equal("2", CStr(Json("/competitors/NED-2402")("included").Single(Function(i) CStr(i("type")) = "events")("id")))
     End Sub
 
     <Fact>
@@ -74,6 +100,14 @@ Public Class ScoringApiTests
         Dim club = Json("/organizations/GBR-6034")("data").Single()
         Assert.Equal("Leeds Taekwondo Academy", CStr(club("attributes")("name")))
         Assert.Equal("GBR", CStr(club("attributes")("country")))
+        Assert.Equal("Taekwondo Centrum Amsterdam", CStr(Json("/organizations/NED-C123")("data").Single()("attributes")("name")))
+        Assert.Equal("Leeds Taekwondo Academy", CStr(Json("/organizations/7")("data").Single()("attributes")("name")))
+        Assert.NotNull(modGetOrganization.GetOrganizationAttributes("", ""))
+    End Sub
+
+    <Fact>
+    Public Sub MedalWinnersGoldSilverAndTwoBronze()
+        Assert.Equal({1, 2, 3, 3}, modGetMedalWinners.GetMedalWinners("").Select(Function(m) m.attributes.position))
     End Sub
 
     <Fact>
@@ -125,5 +159,18 @@ Public Class ScoringApiTests
     Public Sub SessionsAndMatchConfigurationsAnswer()
         Assert.Equal(vbCrLf & "200 Ok", F.HttpGet("/sessions"))
         Assert.Equal("", F.HttpGet("/matchconfigurations"))
+    End Sub
+
+    ''' <summary>Semi-finals of a conventional (cadets) and a best-of-3 (juniors) category without a PTG.</summary>
+    <Fact>
+    Public Sub MatchConfigurationsOfSemiFinalsWithoutPtg()
+        F.Scalar("update lftcatklasserondes set PTG=NULL where id in (1,2)")
+        Try
+            Dim configs = Json("/matches")("included").Where(Function(i) CStr(i("type")) = "match-configurations").ToList()
+            Assert.Equal(0, CInt(configs.First(Function(c) CStr(c("id")).StartsWith("102_"))("attributes")("maxDifference")))
+            Assert.Equal(0, CInt(configs.First(Function(c) CStr(c("id")).StartsWith("104_"))("attributes")("maxDifference")))
+        Finally
+            F.Scalar("update lftcatklasserondes set PTG=12 where id in (1,2)")
+        End Try
     End Sub
 End Class
