@@ -492,8 +492,8 @@ Module WebserverWorldTaekwondo
                 cmdVolgnummer.Parameters.AddWithValue("@categorie", Convert.ToString(main_categorie))
                 cmdVolgnummer.Parameters.AddWithValue("@speeltijd", maak_partijcode(Matchcode))
                 oread = cmdVolgnummer.ExecuteReader
-                oread.Read()
-                VolgNR = oread("volgnummer")
+                ' An unknown match leaves VolgNR 0, and the reader is closed all the same.
+                If oread.Read() Then VolgNR = oread("volgnummer")
                 oread.Close()
             End If
 

@@ -233,10 +233,9 @@ Module modGetMatchConfiguration
             Return oMatchconfiguration
 
         Catch ex As Exception
-            ' Every failure is shown and logged, and the caller gets Nothing just as for an
-            ' invalid configuration.
-            MsgBox(GetExceptionInfo(ex))
-            LogError("WT Protocol Match configuration" & vbCrLf & vbCrLf & ex.Message)
+            ' Every failure is logged, and the caller gets Nothing just as for an invalid
+            ' configuration.
+            LogError("WT Protocol Match configuration" & vbCrLf & vbCrLf & GetExceptionInfo(ex))
             Return Nothing
         Finally
             If oDBRead IsNot Nothing Then oDBRead.Close()

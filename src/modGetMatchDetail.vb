@@ -12,6 +12,7 @@ Module modGetMatchDetail
         Dim dagnummer As String = "", partijnummer As String = ""
         Dim speeldatum As Date = modGlobal.SpeelDatum, partijcodestring As String = ""
         Dim speeldatumlijst As New List(Of Date)
+        Dim rsMatches As OleDbDataReader = Nothing
         ' If maak_partijcode fails for a numeric Addinfo, the error is swallowed and
         ' partijcodestring stays empty, so no match filter is applied.
         Try
@@ -213,7 +214,7 @@ Module modGetMatchDetail
             For Each filterparameter In filterparameters
                 cmdMatches.Parameters.AddWithValue("?", filterparameter)
             Next
-            Dim rsMatches As OleDbDataReader = cmdMatches.ExecuteReader
+            rsMatches = cmdMatches.ExecuteReader
             ' Returned as a plain status string instead of JSON.
             If rsMatches.HasRows = False Then
                 rsMatches.Close()
@@ -381,6 +382,7 @@ Module modGetMatchDetail
             Exit Function
 
         Catch ex As Exception
+            If rsMatches IsNot Nothing Then rsMatches.Close()
             LogError("WT protocol Matches" & vbCrLf & vbCrLf & ex.GetBaseException.ToString)
             Return Nothing
         End Try
