@@ -804,7 +804,6 @@ Module WebserverWorldTaekwondo
 
 
     Private Function Request_Receive_WT(ByVal sender As Object, ByVal context As System.Net.HttpListenerContext) As Boolean
-        Dim buf(2048) As Byte
         Dim command As String = ""
         Dim request As String = ""
         Dim receivedata As String = ""

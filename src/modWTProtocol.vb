@@ -27,7 +27,6 @@ Module modWTProtocol
         'header van alle JSON-files
         Dim dataheader As String = "{" & firstvar & "data" & firstvar & ":["
         Dim dataheaderend As String = "]"
-        Dim includedeliminatecomma As Boolean = False
 
         WTProtocol_Matches = ""
 
@@ -450,7 +449,6 @@ Module modWTProtocol
                         datahold = datahold & includedtmp
                         ' The comma before an include item depends on retrieved, the number of
                         ' items already written for the row, whichever includes are asked for.
-                        includedeliminatecomma = True
 
                         Dim fllcnt As Integer = 0
 
@@ -476,7 +474,6 @@ Module modWTProtocol
                                     ' relationships.
                                     datahold = datahold & WTProtocol_Competitors(jsonstr, Nothing, Nothing, True, True)
                                     retrieved = retrieved + 1
-                                    includedeliminatecomma = False
                                 End If
                                 If ((InStr(LCase(include), "awaycompetitor"))) Then
                                     If retrieved > 0 Then datahold = datahold & ","
