@@ -1,12 +1,6 @@
 Imports System.Net.Sockets
 
 Partial Public Class WS_Main
-    Inherits Telerik.WinControls.UI.RadForm
-
-#Region " cntContextMenuStrip "
-
-#End Region
-
 
     ''' <summary>Check if TCP Port is open</summary>
     Public Async Function IsPortOpenAsync(ipAdd As String, port As Integer) As Task(Of Boolean)

@@ -1,5 +1,4 @@
 Partial Public Class WS_Main
-    Inherits Telerik.WinControls.UI.RadForm
 
     ''' <summary>
     ''' Minimising hides the window and shows the tray icon instead. Double-clicking the icon or the

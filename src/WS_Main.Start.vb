@@ -1,7 +1,6 @@
 Imports System.Threading
 
 Partial Class WS_Main
-    Inherits Telerik.WinControls.UI.RadForm
 
     Private Sub WS_Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         With cmbCategoryName
