@@ -131,9 +131,7 @@ Partial Public Class WS_Main
 
     Private Sub cmbCategorie_SelectedIndexChanged(sender As Object, e As Telerik.WinControls.UI.Data.PositionChangedEventArgs) Handles cmbCategorie.SelectedIndexChanged
         categoriegroep = cmbCategorie.SelectedIndex + 1
-        ' ToString binds to the literal 1 alone, so index 2 gives 2 + "1". Visual Basic evaluates
-        ' that numerically as 3, the same value as categoriegroep.
-        main_categorie = cmbCategorie.SelectedIndex + 1.ToString
+        main_categorie = cmbCategorie.SelectedIndex + 1
     End Sub
 
     Private Sub cboRegisterPSS_SelectedIndexChanged(sender As Object, e As Telerik.WinControls.UI.Data.PositionChangedEventArgs) Handles cboRegisterPSS.SelectedIndexChanged
@@ -295,7 +293,7 @@ Partial Public Class WS_Main
                                                      cmdTestPSS.Text = "Testing..."
                                                  End Sub))
 
-                        Dim connected5 As Boolean = Task.Run(Of Boolean)(Function() IsPortOpenAsync((txtPSS.Text), CInt(txtPort.Text))).Result
+                        Dim connected5 As Boolean = Task.Run(Of Boolean)(Function() IsPortOpenAsync(txtPSS.Text, CInt(txtPort.Text))).Result
 
                         If connected5 = True Then
                             colour = Drawing.Color.Green

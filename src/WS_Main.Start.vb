@@ -11,25 +11,25 @@ Partial Class WS_Main
         End With
         With cmbTimeoutRTDS1
             .Items.Clear()
-            For i As Integer = 0 To 10 Step 1
+            For i As Integer = 0 To 10
                 .Items.Add((i * 100).ToString)
             Next
         End With
         With cmbTimeoutRTDS2
             .Items.Clear()
-            For i As Integer = 0 To 10 Step 1
+            For i As Integer = 0 To 10
                 .Items.Add((i * 100).ToString)
             Next
         End With
         With cmbTimeoutExternal
             .Items.Clear()
-            For i As Integer = 0 To 10 Step 1
+            For i As Integer = 0 To 10
                 .Items.Add((i * 100).ToString)
             Next
         End With
         With cmbTimeoutTP
             .Items.Clear()
-            For i As Integer = 0 To 10 Step 1
+            For i As Integer = 0 To 10
                 .Items.Add((i * 100).ToString)
             Next
         End With
@@ -240,9 +240,7 @@ Partial Class WS_Main
         SpeelDatum = DateTime.ParseExact(Replace(Replace(cmbDatum.Text, "-", "/"), ".", "/"), "dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
         Dim Reader As OleDb.OleDbDataReader
         categoriegroep = cmbCategorie.SelectedIndex + 1
-        ' VB's + with a number and a string adds numerically, so index 2 gives 3, the same value
-        ' as categoriegroep, not "21".
-        main_categorie = cmbCategorie.SelectedIndex + "1".ToString()
+        main_categorie = cmbCategorie.SelectedIndex + 1
 
         ' Tournament ids below 100 become a two-digit file name: id 7 gives 107, then Substring(1,
         ' 2) gives "07", so the file is "tn-07.mdb".
@@ -331,7 +329,7 @@ Partial Class WS_Main
             Organisator = Reader("organisator").ToString
             Veldaanduiding = CType(Reader("Veldaanduiding"), Integer)
             GUID_Toernooi = Reader("GUID_Toernooi").ToString
-            aantal_velden = Reader("banen").ToString
+            aantal_velden = Reader("banen")
             WT_Toernooitype = Reader("WT_Toernooitype").ToString
             ' -1 means the type was never set, so a warning is shown and Kyorugi is used. Values
             ' other than -1, 0 and 4 leave the label as it was.
@@ -457,7 +455,7 @@ Partial Class WS_Main
         cmdScoreboard.Enabled = cmdScoreboard.Visible
         ' An empty data directory is reset to the default on the next tick, so the field never
         ' stays empty.
-        If txtDatadir.Text = "" Then txtDatadir.Text = My.Application.Info.DirectoryPath.ToString & "\data"
+        If txtDatadir.Text = "" Then txtDatadir.Text = My.Application.Info.DirectoryPath & "\data"
         ' "&&" shows a single "&" in the label, because a single "&" would be read as a mnemonic
         ' marker.
         Dim teksttemp = "In TKStrike or KP&&P, use the following  URL to connect: http://<IPAddress>:<Port>"

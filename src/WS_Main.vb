@@ -57,7 +57,7 @@ Partial Public Class WS_Main
             ' With no folder chosen yet, the dialog opens on the "data" folder beside the
             ' executable.
             If txtDatadir.Text = "" Then
-                .SelectedPath = My.Application.Info.DirectoryPath.ToString() & "\data"
+                .SelectedPath = My.Application.Info.DirectoryPath & "\data"
             Else
                 .SelectedPath = txtDatadir.Text
             End If
@@ -101,7 +101,6 @@ Partial Public Class WS_Main
 
         Dim cmd1 As OleDbCommand
         Dim rs1 As OleDbDataReader
-        Dim ms As String = ""
         Dim startdatum As Date
         Dim finaledatum As Date
 
@@ -120,12 +119,11 @@ Partial Public Class WS_Main
                         If startdatum = finaledatum Then
                             datum = Format(startdatum, "dd-MM-yyyy")
                         ElseIf startdatum <> finaledatum Then
-                            ms = "upto"
-                            datum = Format(startdatum, "dd-MM") & Space(1) & ms & Space(1) & Format(finaledatum, "dd-MM") & Space(1) & Format(finaledatum, "yyyy")
+                            datum = Format(startdatum, "dd-MM") & Space(1) & "upto" & Space(1) & Format(finaledatum, "dd-MM") & Space(1) & Format(finaledatum, "yyyy")
                         End If
                         ' Adding 100 and taking two characters zero-pads the id, for example 7
                         ' gives "107" and then "07". The item value stays the numeric toernooiid.
-                        .Items.Add(New Telerik.WinControls.UI.RadListDataItem(CStr(rs1.Item("toernooiid") + 100).ToString.Substring(1, 2) & " " & rs1.Item("Naam") & " (" & datum & ")", rs1.Item("toernooiid")))
+                        .Items.Add(New Telerik.WinControls.UI.RadListDataItem((rs1.Item("toernooiid") + 100).ToString.Substring(1, 2) & " " & rs1.Item("Naam") & " (" & datum & ")", rs1.Item("toernooiid")))
                     Else
                         ' Rows without a name are still listed, with value 0, so the list keeps
                         ' one entry per tournament row.
@@ -182,12 +180,12 @@ Partial Public Class WS_Main
                 finaledatum = rs.Item("finale")
                 With cmbDatum
                     .Items.Clear()
-                    .Items.Add(Format(startdatum, "dd/MM/yyyy").ToString)
+                    .Items.Add(Format(startdatum, "dd/MM/yyyy"))
                     ' One entry is added per day, with both the start and final days included. If
                     ' finale is not after start, only the start day is listed.
                     Do Until startdatum >= finaledatum
                         startdatum = DateAdd("d", 1, startdatum)
-                        datum = Format(startdatum, "dd/MM/yyyy").ToString
+                        datum = Format(startdatum, "dd/MM/yyyy")
                         .Items.Add(datum)
                     Loop
                 End With
@@ -205,7 +203,6 @@ Partial Public Class WS_Main
         Dim I As Int32
         Dim J As Int32
 
-        Dim Z As String = ""
         Dim strOmschr As String = ""
         Dim teStrepen As String = ""
 
@@ -223,7 +220,7 @@ Partial Public Class WS_Main
             ' DBNull value into an empty string.
             For I = 1 To 4
                 strOmschr = ""
-                teStrepen = rs.Item(Z & "catgroep" & Trim(Str(I))) & ""
+                teStrepen = rs.Item("catgroep" & Trim(Str(I))) & ""
                 ' Age-category ids 1 to 15 are probed one query at a time. Each reader is closed
                 ' on every pass so the next one can open on cn.
                 For J = 1 To 15
