@@ -58,9 +58,7 @@ Module modFuncties
     ''' Input must be exactly dd/MM/yyyy; day and month are swapped into MM/dd/yyyy.
     ''' </summary>
     Public Function ConvertDate(ByVal datum As String) As String
-        Dim developerdate = DateTime.Parse(DateTime.ParseExact(datum, "dd/MM/yyyy", CultureInfo.CurrentCulture)).ToString("MM/dd/yyyy", CultureInfo.GetCultureInfo("es-US"))
-
-        Return developerdate
+        Return DateTime.ParseExact(datum, "dd/MM/yyyy", CultureInfo.CurrentCulture).ToString("MM/dd/yyyy", CultureInfo.GetCultureInfo("es-US"))
 
     End Function
 
@@ -69,10 +67,8 @@ Module modFuncties
     ''' </summary>
     Public Function ConvertDateSQL(ByVal datum As String) As String
         Dim vuldatum As Date = DateTime.ParseExact(datum, "dd/MM/yyyy", CultureInfo.CurrentCulture)
-        Dim developerdate As String
-        developerdate = "#" & DateTime.Parse(vuldatum).ToString("MM/dd/yyyy", CultureInfo.GetCultureInfo("es-US")) & "#"
 
-        Return developerdate
+        Return "#" & vuldatum.ToString("MM/dd/yyyy", CultureInfo.GetCultureInfo("es-US")) & "#"
 
     End Function
 
@@ -99,9 +95,9 @@ Module modFuncties
         If speeltijd = "" Or speeltijd = Nothing Then
             Partijcode = ""
         Else
-            If Veldaanduiding <> "1" Then   ' veldnummer is cijfer!
+            If Veldaanduiding <> 1 Then   ' veldnummer is cijfer!
                 Partijcode = Left(speeltijd, 2) & Right(speeltijd, 2)
-            ElseIf Veldaanduiding = "1" Then  ' veldnummer is letter
+            ElseIf Veldaanduiding = 1 Then  ' veldnummer is letter
                 Partijcode = Chr(Val(Left(speeltijd, 2)) + 64) & Right(speeltijd, 2)
             End If
             'streepje gewijzigd naar punt, werd geweigerd
@@ -120,11 +116,7 @@ Module modFuncties
     ''' shorter than 3 characters returns "0".
     ''' </summary>
     Public Function maak_partijcode(ByRef wedstrijdnummer As String) As String
-        Dim antw As String = ""
-        Dim sep_wed As String = ""
-
-        sep_wed = wedstrijdnummer
-        sep_wed = Replace(Trim(sep_wed), vbCr, "")
+        Dim sep_wed As String = Replace(Trim(wedstrijdnummer), vbCr, "")
 
         If Len(sep_wed) < 3 Then
             Return 0
@@ -153,8 +145,7 @@ Module modFuncties
         If InStr(sep_wed, ".") <> 0 Then
             sep_char = Mid(sep_wed, InStr(sep_wed, ".") + 1, 1)
         End If
-        antw = Left(sep_wed, 2) & sep_char & Mid(sep_wed, 3, 2)
-        Return antw
+        Return Left(sep_wed, 2) & sep_char & Mid(sep_wed, 3, 2)
     End Function
 
     ''' <summary>
@@ -192,32 +183,31 @@ Module modFuncties
     End Sub
 
     ''' <summary>
-    ''' horpos holds Top and verpos holds Left; the returned point is (Left, Top). Any failure
-    ''' leaves both at 0 because of Resume Next.
+    ''' The returned point is (Left, Top). Any failure leaves both at 0 because of Resume Next.
     ''' </summary>
     Public Function lees_positie(frm As Form) As Point
         On Error Resume Next
 
-        Dim horpos As Integer = 0
         Dim verpos As Integer = 0
+        Dim horpos As Integer = 0
 
         If frm.WindowState = FormWindowState.Normal Or frm.WindowState = FormWindowState.Maximized Then
-            horpos = GetSetting("TP4_Webserver", "Forms\" & frm.Name, "Top", frm.Top)
-            verpos = GetSetting("TP4_Webserver", "Forms\" & frm.Name, "left", frm.Left)
+            verpos = GetSetting("TP4_Webserver", "Forms\" & frm.Name, "Top", frm.Top)
+            horpos = GetSetting("TP4_Webserver", "Forms\" & frm.Name, "left", frm.Left)
             ' Only Left is clamped; a negative Top is returned as stored.
-            If verpos < 0 Then
-                verpos = 0
+            If horpos < 0 Then
+                horpos = 0
             End If
             ' On a single screen, a position saved on a second monitor is shifted back by one
             ' screen width.
             If Screen.AllScreens.Count = 1 Then
-                If verpos > (Screen.PrimaryScreen.WorkingArea.Width) Then
-                    verpos = verpos - Screen.PrimaryScreen.WorkingArea.Width
+                If horpos > (Screen.PrimaryScreen.WorkingArea.Width) Then
+                    horpos = horpos - Screen.PrimaryScreen.WorkingArea.Width
                 End If
             End If
         End If
 
-        lees_positie = New Point(verpos, horpos)
+        lees_positie = New Point(horpos, verpos)
 
         frm.BringToFront()
 
@@ -267,7 +257,7 @@ Module modFuncties
         Dim uren As Integer = CInt(Left(tijd, 2))
         Dim minuten As Integer = CInt(tijd.Substring(3, 2))
         ' Building the date makes invalid parts throw, for example hour 24 or 31 February.
-        Dim DatumTijd As Date = (New DateTime(jaar, maand, dag, uren, minuten, 00, DateTimeKind.Utc))
+        Dim DatumTijd As Date = New DateTime(jaar, maand, dag, uren, minuten, 0, DateTimeKind.Utc)
 
         Dim returnstring As String
         returnstring = jaar.ToString & "-" & (maand + 100).ToString.Substring(1, 2) & "-" & (dag + 100).ToString.Substring(1, 2) & "-T" &
