@@ -11,7 +11,7 @@ Public Class WS_DaedoScreens
     Public DaedoScreen As New List(Of pnlDaedoScreen)
     Dim FormLoad As Boolean = True
 
-    Private Sub TKW_DaedoScreens_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub WS_DaedoScreens_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' haal de laatste positie op
         lees_positie(Me)
 
@@ -48,27 +48,27 @@ Public Class WS_DaedoScreens
         DaedoScreen.Item(11).CourtNo = "Court 12"
 
         Dim cmd As OleDb.OleDbCommand
-        Dim m As OleDb.OleDbDataReader
+        Dim rs As OleDb.OleDbDataReader
         cmd = New OleDb.OleDbCommand("Select * from toernooiTKW", cn)
-        m = cmd.ExecuteReader
-        If m.HasRows Then
+        rs = cmd.ExecuteReader
+        If rs.HasRows Then
             ' lees de toernooigegevens
-            m.Read()
+            rs.Read()
             ' aantal banen bepaalt het aantal tonen
-            For i As Integer = m("banen") To 11
+            For i As Integer = rs("banen") To 11
                 ' Hides panels from zero-based index banen upward. For example, banen = 4 hides
                 ' indices 4 to 11, leaving courts 1 to 4 visible. A value above 11 hides nothing.
                 DaedoScreen(i).Visible = False
             Next
             ' Each further group of three courts adds 417 pixels of width. Above twelve courts the
             ' width stays at its designer size.
-            If m("banen") <= 3 Then
+            If rs("banen") <= 3 Then
                 Me.Width = 434
-            ElseIf m("banen") <= 6 Then
+            ElseIf rs("banen") <= 6 Then
                 Me.Width = 851
-            ElseIf m("banen") <= 9 Then
+            ElseIf rs("banen") <= 9 Then
                 Me.Width = 1268
-            ElseIf m("banen") <= 12 Then
+            ElseIf rs("banen") <= 12 Then
                 Me.Width = 1685
             End If
 
@@ -80,23 +80,23 @@ Public Class WS_DaedoScreens
             homecp.Add(New HomeCompetitor)
             awaycp.Clear()
             awaycp.Add(New AwayCompetitor)
-            For i As Integer = 1 To m("banen")
+            For i As Integer = 1 To rs("banen")
                 homecp.Add(New HomeCompetitor)
                 awaycp.Add(New AwayCompetitor)
             Next
 
             Me.Show()
         End If
-        m.Close()
+        rs.Close()
 
     End Sub
 
-    Private Sub TKW_DaedoScreens_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub WS_DaedoScreens_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         ' bewaar de laatste positie
         bewaar_positie(Me)
     End Sub
 
-    Private Sub TKW_DaedoScreens_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub WS_DaedoScreens_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         Me.Dispose()
     End Sub
 
