@@ -255,12 +255,12 @@ Partial Class WS_Main
         End With
         WT_Thread.Start()
 
-        WT_Thread2 = New Threading.Thread(AddressOf WebserverCallerdata.CallerDataDetail)
-        With WT_Thread2
+        CallerdataThread = New Threading.Thread(AddressOf WebserverCallerdata.CallerDataDetail)
+        With CallerdataThread
             .Priority = ThreadPriority.Highest
             .Name = "Android Caller communication"
         End With
-        WT_Thread2.Start()
+        CallerdataThread.Start()
 
 
         'RTDS thread

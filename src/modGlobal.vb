@@ -44,7 +44,6 @@ Module modGlobal
     ''' value written on one thread is seen by all the others.
     ''' </summary>
     Public WT_Thread As Threading.Thread
-    Public WT_Thread2 As Threading.Thread
     Public rtds1thread As Threading.Thread
     Public rtds2thread As Threading.Thread
     Public Processdatathread As Threading.Thread
