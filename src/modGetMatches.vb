@@ -15,12 +15,12 @@ Module modGetMatches
 		Dim CurrentDay As String = ""
 		Dim CurrentDate As DateTime = SpeelDatum
 
-		Dim alActions As New List(Of Date)
+		Dim speeldatumlijst As New List(Of Date)
 		Dim ad As OleDbDataReader
 		Dim MatchnoStr As String = ""
 		Dim strPartijcode As String = ""
 		Dim filterstr As String = ""
-		Dim filterdata As String = ""
+		Dim sortstr As String = ""
 		Dim filterparams As New List(Of Object)
 		Dim daedoReader As OleDbDataReader
 
@@ -43,14 +43,14 @@ Module modGetMatches
 			strPartijcode = maak_partijcode(MatchnoStr)
 		End If
 
-		' Ascending order makes day N the (N-1)th entry, e.g. day "1" maps to alActions(0).
+		' Ascending order makes day N the (N-1)th entry, e.g. day "1" maps to speeldatumlijst(0).
 		strsql = "Select * from dagen order by datum asc"
 
 		daedoReader = New OleDbCommand(strsql, cn).ExecuteReader
 		If daedoReader.HasRows Then
 			With daedoReader
 				While .Read()
-					alActions.Add(daedoReader("datum"))
+					speeldatumlijst.Add(daedoReader("datum"))
 				End While
 			End With
 		End If
@@ -58,7 +58,7 @@ Module modGetMatches
 
 		If CurrentDay <> "" Then
 			Try
-				CurrentDate = alActions.Item(CInt(CurrentDay) - 1)
+				CurrentDate = speeldatumlijst.Item(CInt(CurrentDay) - 1)
 			Catch ex As Exception
 				Return Nothing
 			End Try
@@ -149,42 +149,42 @@ Module modGetMatches
 					'sort = [order]=rondenaam
 					'sort = [order]=-mat
 					If sort = "mat" Then
-						If filterdata = "" Then
-							filterdata = " order by "
+						If sortstr = "" Then
+							sortstr = " order by "
 						Else
-							filterdata = filterdata & ","
+							sortstr = sortstr & ","
 						End If
-						filterdata = filterdata & " speelveld asc,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc"
+						sortstr = sortstr & " speelveld asc,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc"
 					End If
 					If sort = "-mat" Then
-						If filterdata = "" Then
-							filterdata = " order by "
+						If sortstr = "" Then
+							sortstr = " order by "
 						Else
-							filterdata = filterdata & ","
+							sortstr = sortstr & ","
 						End If
 
-						filterdata = filterdata & " speelveld desc,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc"
+						sortstr = sortstr & " speelveld desc,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc"
 					End If
 					If sort = "estimated" Then
-						If filterdata = "" Then
-							filterdata = " order by "
+						If sortstr = "" Then
+							sortstr = " order by "
 						Else
-							filterdata = filterdata & ","
+							sortstr = sortstr & ","
 						End If
-						filterdata = filterdata & " (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) desc"
+						sortstr = sortstr & " (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) desc"
 					End If
 					If sort = "scheduled" Then
-						If filterdata = "" Then
-							filterdata = " order by "
+						If sortstr = "" Then
+							sortstr = " order by "
 						Else
-							filterdata = filterdata & ","
+							sortstr = sortstr & ","
 						End If
-						filterdata = filterdata & " (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc,partijstart asc"
+						sortstr = sortstr & " (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc,partijstart asc"
 					End If
 				Next
 			Else
 				' With no sort keys, fights are ordered by time key, then start time.
-				filterdata = filterdata & " order by (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc,partijstart asc"
+				sortstr = sortstr & " order by (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc,partijstart asc"
 			End If
 
 			' The row limit comes from the registry, default "5", and is concatenated into TOP.
@@ -222,8 +222,8 @@ Module modGetMatches
 
 			strsql = strsql & filterstr
 
-			If filterdata <> "" Then
-				strsql = strsql & filterdata
+			If sortstr <> "" Then
+				strsql = strsql & sortstr
 			End If
 
 			Dim matchcommand As New OleDbCommand(strsql, cn)
@@ -265,22 +265,22 @@ Module modGetMatches
 							rondenaam = Maak_RondenaamWT("R1", ad("dln").ToString, 1, 1)
 						End If
 
-						Dim DogStatus As String
+						Dim MatchStatus As String
 						' A winner of "1" or "2" marks the fight finished. Any other value counts
 						' as scheduled.
-						If ad("winnaar") = "1" Or ad("winnaar") = "2" Then DogStatus = "FINISHED" Else DogStatus = "SCHEDULED"
+						If ad("winnaar") = "1" Or ad("winnaar") = "2" Then MatchStatus = "FINISHED" Else MatchStatus = "SCHEDULED"
 						Dim Partijstart As String = ad("partijstart") & ""
 						' An empty start time defaults to 09:00, and scheduled, estimated and
 						' actual start all get the same value.
 						If Partijstart = "" Then Partijstart = "09:00"
-						Dim firstpart As String = ad("rondenaam").ToString
+						Dim rondecode As String = ad("rondenaam").ToString
 						Dim JSON_MatchConfigurationID As String = ""
 
 						' Finals and semifinals use their own round settings GUID, so the same
 						' fight code yields a different configuration id per round type.
-						If firstpart = "F" Then
+						If rondecode = "F" Then
 							JSON_MatchConfigurationID = Partijcode(ad("speeltijd").ToString) & "_" & ad("GUID_lftklasserondesF")
-						ElseIf firstpart = "HF" Then
+						ElseIf rondecode = "HF" Then
 							JSON_MatchConfigurationID = Partijcode(ad("speeltijd").ToString) & "_" & ad("GUID_lftklasserondesHF")
 						Else
 							JSON_MatchConfigurationID = Partijcode(ad("speeltijd").ToString) & "_" & ad("GUID_lftklasserondes")
@@ -295,7 +295,7 @@ Module modGetMatches
 						.mat = Integer.Parse(ad("speelveld").ToString),
 						 .number = JSON_ID,
 						 .phase = rondenaam,
-						.schedule = New cls_JSON_Lookup.JSON_Schedule With {.status = DogStatus, .scheduledStart = maakProtocoldatumtijd(CurrentDate, Partijstart), .estimatedStart = maakProtocoldatumtijd(CurrentDate, Partijstart), .actualStart = maakProtocoldatumtijd(CurrentDate, Partijstart)},
+						.schedule = New cls_JSON_Lookup.JSON_Schedule With {.status = MatchStatus, .scheduledStart = maakProtocoldatumtijd(CurrentDate, Partijstart), .estimatedStart = maakProtocoldatumtijd(CurrentDate, Partijstart), .actualStart = maakProtocoldatumtijd(CurrentDate, Partijstart)},
 						.result = New cls_JSON_Lookup.JSON_Result With {.status = Nothing, .decision = Nothing, .homeType = Nothing, .awayType = Nothing},
 						.score = New cls_JSON_Lookup.JSON_Score With {.home = 0, .away = 0},
 						.penalties = New cls_JSON_Lookup.JSON_Penalties With {.home = 0, .away = 0},
