@@ -92,13 +92,13 @@ Module modGetMatchActions
                     If filter(0) = "event" Then
                         ' Takes the text after the first "-", appends "Kg" and turns every "u"
                         ' into "-". "m-u58" becomes "-58Kg".
-                        Dim GAL As String = Mid(filter(1), InStr(filter(1), "-") + 1) & "Kg"
-                        GAL = Replace(GAL, "u", "-")
+                        Dim eventnaam As String = Mid(filter(1), InStr(filter(1), "-") + 1) & "Kg"
+                        eventnaam = Replace(eventnaam, "u", "-")
                         ' Substring match on the poule name; only the first row read is used. With
                         ' no match, dln stays empty and no match qualifies.
                         SQL = "select * from poule_indeling where instr(fullname, ?) >0 "
                         Dim cmdEvent As New OleDb.OleDbCommand(SQL, cn)
-                        cmdEvent.Parameters.AddWithValue("?", GAL)
+                        cmdEvent.Parameters.AddWithValue("?", eventnaam)
                         dr = cmdEvent.ExecuteReader
                         Dim dln As String = ""
                         If dr.Read() Then dln = dr("pouledln")
@@ -190,7 +190,7 @@ Module modGetMatchActions
             Else
                 '-->JSON    
 
-                Dim JSCON_DATA As New All_JSON_Classes.JSON_Container
+                Dim JSON_DATA As New All_JSON_Classes.JSON_Container
                 Dim data As New List(Of Object)
                 Dim included As New List(Of Object)
                 Dim lijstMatch As New List(Of JSON_Match)
@@ -216,15 +216,15 @@ Module modGetMatchActions
                             Dim planned_start As String = drMatch("partijstart") & ""
                             ' A match with no planned start is shown at 09:00.
                             If planned_start = "" Then planned_start = "09:00"
-                            Dim MatchEvent As String = drMatch("rondenaam").ToString
+                            Dim rondecode As String = drMatch("rondenaam").ToString
                             Dim MatchConfiguration As String = ""
                             ' The configuration id is the match code plus the round settings GUID
                             ' for the phase: F for the final, HF for the semi final, the general
                             ' one otherwise.
-                            If MatchEvent = "F" Then
+                            If rondecode = "F" Then
                                 MatchConfiguration = Partijcode(drMatch("speeltijd").ToString()) & "_" & drMatch("GUID_lftklasserondesF")
                             Else
-                                If MatchEvent = "HF" Then
+                                If rondecode = "HF" Then
                                     MatchConfiguration = Partijcode(drMatch("speeltijd").ToString()) & "_" & drMatch("GUID_lftklasserondesHF")
                                 Else
                                     MatchConfiguration = Partijcode(drMatch("speeltijd").ToString()) & "_" & drMatch("GUID_lftklasserondes")
@@ -285,8 +285,8 @@ Module modGetMatchActions
                             cntr += 1
                         End While
                     End With
-                    JSCON_DATA.data = data
-                    JSCON_DATA.included = included
+                    JSON_DATA.data = data
+                    JSON_DATA.included = included
 
                     dr.Close()
                     Try
@@ -296,7 +296,7 @@ Module modGetMatchActions
 
                 End If
 
-                Return CleanUpJSON(JSCON_DATA)
+                Return CleanUpJSON(JSON_DATA)
             End If
         Catch ex As Exception
             ' Any failure logs the base exception and returns Nothing instead of a status text.
