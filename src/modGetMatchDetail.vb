@@ -246,13 +246,13 @@ Module modGetMatchDetail
                         Dim partijstart As String = .Item("partijstart") & ""
                         If partijstart = "" Then partijstart = "09:00"
 
-                        Dim strPhaseGUID = .Item("rondenaam").ToString
+                        Dim strRondecode = .Item("rondenaam").ToString
                         Dim lftclassround As String = ""
                         ' The match configuration id is the match code plus the round GUID for the
                         ' phase: final, semi-final (HF), or any other round.
-                        If strPhaseGUID = "F" Then
+                        If strRondecode = "F" Then
                             lftclassround = Partijcode(.Item("speeltijd").ToString) & "_" & .Item("GUID_lftklasserondesF")
-                        ElseIf strPhaseGUID = "HF" Then
+                        ElseIf strRondecode = "HF" Then
                             lftclassround = Partijcode(.Item("speeltijd").ToString) & "_" & .Item("GUID_lftklasserondesHF")
 
                         Else
@@ -260,7 +260,7 @@ Module modGetMatchDetail
 
                         End If
 
-                        Dim strLookupGUID As String = Partijcode(.Item("speeltijd").ToString)
+                        Dim strPartijcode As String = Partijcode(.Item("speeltijd").ToString)
 
                         Dim detaillijn As New cls_JSON_MatchDetail.JSON_MatchDetail
                         With detaillijn
@@ -273,7 +273,7 @@ Module modGetMatchDetail
                             ' value shorter than five characters makes Substring throw.
                             .attributes = New cls_JSON_MatchDetail.JSON_MatchDetailAttributes With {
                                 .mat = Integer.Parse(rsMatches("speelveld").ToString),
-                                .number = strLookupGUID,
+                                .number = strPartijcode,
                                 .phase = RondeNaam,
                                 .schedule = New cls_JSON_Lookup.JSON_Schedule With {
                                     .status = IIf(rsMatches("winnaar") <> "1" And rsMatches("winnaar") <> "2", "SCHEDULED", "FINISHED"),
@@ -339,7 +339,7 @@ Module modGetMatchDetail
                                     .data = New cls_JSON_Matchconfiguration.JSON_MatchConfigurationData With {.type = "match-configurations", .id = lftclassround}
                                 },
                                 .refereeAssignment = New cls_JSON_Relationship.JSON_MatchDetail_RefereeAssignment_Relationship With {
-                                    .data = New cls_JSON_RefereeAssignment.JSON_RefereeAssignmentData With {.type = "match-referee-assignments", .id = strLookupGUID}
+                                    .data = New cls_JSON_RefereeAssignment.JSON_RefereeAssignmentData With {.type = "match-referee-assignments", .id = strPartijcode}
                                 }
                             }
                         End With
@@ -354,11 +354,11 @@ Module modGetMatchDetail
                             New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = home, .attributes = modGetParticipant.GetParticipantAttributes(home, Nothing, Nothing)},
                             New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = away, .attributes = modGetParticipant.GetParticipantAttributes(away, Nothing, Nothing)}
                             }
-                        ' Its id is the same match code as strLookupGUID.
+                        ' Its id is the same match code as strPartijcode.
                         MatchDetailListItems.Add(New cls_JSON_RefereeAssignment.JSON_RefereeAssignment With {
                             .type = "match-referee-assignments",
                             .id = Partijcode(rsMatches("speeltijd").ToString),
-                            .attributes = modGetRefereeAssignment.GetRefereeAssignmentAttributes(strLookupGUID, Nothing, Nothing, False, True)
+                            .attributes = modGetRefereeAssignment.GetRefereeAssignmentAttributes(strPartijcode, Nothing, Nothing, False, True)
                         })
 
                         Dim TeamData = MatchDetailListItems
