@@ -9,7 +9,7 @@ Module modGetEvent
         Dim drXp As OleDbDataReader
         Dim document As New All_JSON_Classes.JSON_Container
 
-        Dim dud As New List(Of Object)
+        Dim eventlist As New List(Of Object)
         Dim info As New List(Of Object)
 
 
@@ -98,11 +98,11 @@ Module modGetEvent
 
                 Dim relat As New List(Of Object)
 
-                dud.Add(data)
+                eventlist.Add(data)
 
                 ' The same list is reassigned on each row, so the document ends up holding every
                 ' event.
-                document.data = dud
+                document.data = eventlist
 
                 If includes IsNot Nothing AndAlso includes.Count > 0 Then
                     info.Add(relat)
