@@ -274,13 +274,11 @@ Module modGetMatchActions
                                 New JSON_Participant With {.type = "participants", .id = S2, .attributes = GetParticipantAttributes(S2, Nothing, Nothing)}}
                             included_objects.Add(New JSON_RefereeAssignment With {.type = "match-referee-assignments", .id = Partijcode(drMatch("speeltijd").ToString), .attributes = GetRefereeAssignmentAttributes(RefereeAssignment, Nothing, Nothing, False, True)})
                             'included containing the related objects
-                            Dim lstIncluded As List(Of Object)
-                            lstIncluded = included_objects
                             data.Add(jsonMatch)
                             ' Each match adds its own list, so included holds one nested list per
                             ' match in the same order as data. Competitors shared between matches
                             ' appear again in each list.
-                            included.Add(lstIncluded)
+                            included.Add(included_objects)
 
                             cntr += 1
                         End While

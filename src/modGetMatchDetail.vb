@@ -361,10 +361,8 @@ Module modGetMatchDetail
                             .attributes = modGetRefereeAssignment.GetRefereeAssignmentAttributes(strPartijcode, Nothing, Nothing, False, True)
                         })
 
-                        Dim TeamData = MatchDetailListItems
-
                         DataList.Add(detaillijn)
-                        IncludeList.Add(TeamData)
+                        IncludeList.Add(MatchDetailListItems)
                         cnt = cnt + 1
                     End While
 

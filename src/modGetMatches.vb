@@ -320,15 +320,13 @@ Module modGetMatches
 						New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = homecompetitor, .attributes = GetParticipantAttributes(homecompetitor, Nothing, Nothing)},
 						New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = awaycompetitor, .attributes = GetParticipantAttributes(awaycompetitor, Nothing, Nothing)}
 							}
-						Dim refAss = New cls_JSON_RefereeAssignment.JSON_RefereeAssignment With {.type = "match-referee-assignments", .id = Partijcode(ad("speeltijd").ToString), .attributes = GetRefereeAssignmentAttributes(JSON_ID, Nothing, Nothing, False, True)}
-						included.Add(refAss)
+						included.Add(New cls_JSON_RefereeAssignment.JSON_RefereeAssignment With {.type = "match-referee-assignments", .id = Partijcode(ad("speeltijd").ToString), .attributes = GetRefereeAssignmentAttributes(JSON_ID, Nothing, Nothing, False, True)})
 
 
 						' Add the data to the collection 
 						' and save the element, to add relevant associated data
-						Dim associateddata = included
 						JSON_Data.Add(myMatch)
-						JSON_Included.Add(associateddata)
+						JSON_Included.Add(included)
 						' Both lists are assigned by reference, so reassigning them inside the
 						' loop changes nothing.
 						JSON_Container.data = JSON_Data

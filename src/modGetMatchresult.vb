@@ -334,11 +334,10 @@ Module modGetMatchresult
                            New cls_JSON_Participant.JSON_Participant With {.type = "participants", .id = competitor2, .attributes = modGetParticipant.GetParticipantAttributes(competitor2, Nothing, Nothing)}
                         }
                         Included.Add(New cls_JSON_RefereeAssignment.JSON_RefereeAssignment With {.type = "match-referee-assignments", .id = modFuncties.Partijcode(DataReader("speeltijd").ToString), .attributes = modGetRefereeAssignment.GetRefereeAssignmentAttributes(matchreferee_id, Nothing, Nothing, False, True)})
-                        Dim mat = Included
                         JSON_data.Add(match)
                         ' The whole list is added as one element, so included holds one nested
                         ' list per match, at the same index as its match in data.
-                        JSON_included.Add(mat)
+                        JSON_included.Add(Included)
                         partcursor += 1
                     End While
                 End With
