@@ -81,7 +81,6 @@ Module modGetCompetitor
                 Dim rSeed As String = If(Not IsDBNull(dbRead.Item("onderdeel_1")) AndAlso dbreadCompetitor.HasRows, IIf(dbreadCompetitor.Item("Plaatsing") <> "99", dbreadCompetitor.Item("Plaatsing"), Nothing), Nothing)
 
                 Dim jsonData As New cls_JSON_Competitor.JSON_Competitor With {.type = "competitors", .id = compid}
-                Dim jsonAtt As cls_JSON_Competitor.JSON_Competitor = jsonData
                 ' tvInitialName is the first letter of roepnaam, a dot, a space and the last name,
                 ' cut to 12 characters, so jan and Jansen-Smit give J. Jansen-Sm. A null roepnaam
                 ' makes CStr throw.
@@ -95,11 +94,11 @@ Module modGetCompetitor
                     .seed = rSeed,
                     .country = dbRead.Item("afk").ToString}
 
-                jsonAtt.relationships = New cls_JSON_Relationships.JSON_Competitor_Relationships With {
+                jsonData.relationships = New cls_JSON_Relationships.JSON_Competitor_Relationships With {
                     .organization = New cls_JSON_Relationship.JSON_Competitor_Organization_Relationship With {
                     .data = New cls_JSON_Organization.JSON_OrganizationData With {.type = "organizations", .id = "ORG_" & compid}}}
 
-                jsonAtt.relationships.[event] = New cls_JSON_Relationship.JSON_Competitor_Event_Relationship With {
+                jsonData.relationships.[event] = New cls_JSON_Relationship.JSON_Competitor_Event_Relationship With {
                     .data = New cls_JSON_Event.JSON_EventData With {.type = "events", .id = CStr(dbRead.Item("onderdeel_1"))}}
 
                 Dim InclOrg As New List(Of Object) From {

@@ -193,8 +193,7 @@ Module modGetMatchConfiguration
                     ' use PTG only when UsePTG_SFF is 1 or missing; any other value sends 99.
                     If oMatchconfiguration.rules <> "BESTOF3" Then
                         If add_info_volgorde = 1 Then
-                            Dim value As Integer = CInt(IIf(IsDBNull(oDBRead.Item("PTG")), 0, oDBRead.Item("PTG")))
-                            oMatchconfiguration.maxDifference = value
+                            oMatchconfiguration.maxDifference = CInt(IIf(IsDBNull(oDBRead.Item("PTG")), 0, oDBRead.Item("PTG")))
                         ElseIf add_info_volgorde = 2 Or add_info_volgorde = 3 Then
                             If Not IsDBNull(oDBRead.Item("UsePTG_SFF")) Then
                                 If oDBRead.Item("UsePTG_SFF") = 1 Then

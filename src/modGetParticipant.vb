@@ -224,10 +224,6 @@ Module modGetParticipant
 
     Function GetParticipantAttributes(Addinfo As String, Optional filters As List(Of String) = Nothing, Optional includes As List(Of String) = Nothing) As cls_JSON_Participant.JSON_ParticipantAttributes
 
-
-        Dim qry As String = ""
-        Dim Participant As String = ""
-
         Return Nothing
 
     End Function
