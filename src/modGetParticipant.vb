@@ -147,7 +147,7 @@ Module modGetParticipant
                         .relationships = New cls_JSON_Relationships.JSON_Participant_Relationships With {.organization = New cls_JSON_Relationship.JSON_Participant_Organization_Relationship With {.data = New cls_JSON_Organization.JSON_OrganizationData With {.type = "organizations", .id = "ORG_" & requestedID}}}
                         'Add organisation object in includes, since we did the link in relationships one line first
                         Dim req_class_organization As New List(Of Object) From {
-                            New cls_JSON_Organization.JSON_Organization With {.type = "organizations", .id = "ORG_" & requestedID, .attributes = GetOrganizationAttributes("ORG_" & requestedID.ToString, "ATHLETE")}}
+                            New cls_JSON_Organization.JSON_Organization With {.type = "organizations", .id = "ORG_" & requestedID, .attributes = GetOrganizationAttributes("ORG_" & requestedID, "ATHLETE")}}
                         ' The organization id is "ORG_" plus the participant id, which
                         ' GetOrganizationAttributes strips again to find the club.
                         JSON_data.Add(req_class_participant)
