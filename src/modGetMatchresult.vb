@@ -242,14 +242,14 @@ Module modGetMatchresult
                         ' A GAL id of at least 4 characters is used as it is. Otherwise the id is
                         ' built from the start number, so an empty GAL with startnummer 17 gives
                         ' "TPL-17".
-                        Dim competitor1 As String = IIf(DataReader("gal1").ToString.Length >= 4, (DataReader("GAL1").ToString), "TPL-" & DataReader("startnummer1"))
-                        Dim competitor2 As String = IIf(DataReader("gal2").ToString.Length >= 4, (DataReader("GAL2").ToString), "TPL-" & DataReader("startnummer2"))
+                        Dim competitor1 As String = IIf(DataReader("gal1").ToString.Length >= 4, DataReader("GAL1").ToString, "TPL-" & DataReader("startnummer1"))
+                        Dim competitor2 As String = IIf(DataReader("gal2").ToString.Length >= 4, DataReader("GAL2").ToString, "TPL-" & DataReader("startnummer2"))
 
                         Dim rondenaam As String
                         ' Only pouletype 0 uses the stored round name. Every other type is
                         ' reported with round "R1" and a final argument of 1.
                         If DataReader("pouletype") = 0 Then
-                            rondenaam = (modRondenaam.Maak_RondenaamWT(DataReader("rondenaam").ToString, DataReader("dln").ToString, 1, 0))
+                            rondenaam = modRondenaam.Maak_RondenaamWT(DataReader("rondenaam").ToString, DataReader("dln").ToString, 1, 0)
                         Else
                             rondenaam = modRondenaam.Maak_RondenaamWT("R1", DataReader("dln").ToString, 1, 1)
                         End If
@@ -272,8 +272,8 @@ Module modGetMatchresult
                         ' Uitslag holds the home score in characters 1-2 and the away score in
                         ' characters 4-5, so "03-01" gives 3 and 1. A shorter or null value
                         ' throws.
-                        Dim scorehead As Integer = Convert.ToInt16(DataReader("Uitslag").substring(0, +2))
-                        Dim scoretail As Integer = Convert.ToInt16(DataReader("Uitslag").substring(+3, +2))
+                        Dim scorehead As Integer = Convert.ToInt16(DataReader("Uitslag").substring(0, 2))
+                        Dim scoretail As Integer = Convert.ToInt16(DataReader("Uitslag").substring(3, 2))
                         Dim penhead As Integer
                         Dim pentail As Integer
                         If Not IsDBNull(DataReader("WarningsBlue")) Then penhead = DataReader("WarningsBlue") Else penhead = 0
