@@ -161,7 +161,6 @@ Module modGetMatchActions
             ' lftcatklasserondes.
             SQL &= "left join lftcatklasserondes lft On (lft.klasse=pi.klasse+1 And lft.lftcat=pi.leeftijdcategorie+1))) "
             SQL &= "left join toernooiindexpss TP on TP.volgnummer=tx.volgnummer "
-            'Added for using Startnummer rather than GAL   
             If der_datum <> "" Then
                 ' Access date literals between # are read month-first, hence MM/dd/yyyy.
                 SQL &= "where categorie='" & categoriegroep & "' and SpeelDatum =#" & Format(dag_datum, "MM/dd/yyyy") & "#"
