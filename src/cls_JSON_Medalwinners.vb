@@ -2,10 +2,10 @@ Imports System
 Imports System.Text.Json.Serialization
 
 
-''' <summary>
-''' Identifier-only form: type and id point at a medal winner without its attributes.
-''' </summary>
 Module cls_JSON_Medalwinners
+    ''' <summary>
+    ''' Identifier-only form: type and id point at a medal winner without its attributes.
+    ''' </summary>
     Public Class JSON_MedalWinnerdata
         Public Property type As String
         Public Property id As String
