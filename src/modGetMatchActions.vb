@@ -92,13 +92,13 @@ Module modGetMatchActions
                     If filter(0) = "event" Then
                         ' Takes the text after the first "-", appends "Kg" and turns every "u"
                         ' into "-". "m-u58" becomes "-58Kg".
-                        Dim GAL As String = Mid(filter(1), InStr(filter(1), "-") + 1) & "Kg"
-                        GAL = Replace(GAL, "u", "-")
+                        Dim eventnaam As String = Mid(filter(1), InStr(filter(1), "-") + 1) & "Kg"
+                        eventnaam = Replace(eventnaam, "u", "-")
                         ' Substring match on the poule name; only the first row read is used. With
                         ' no match, dln stays empty and no match qualifies.
                         SQL = "select * from poule_indeling where instr(fullname, ?) >0 "
                         Dim cmdEvent As New OleDb.OleDbCommand(SQL, cn)
-                        cmdEvent.Parameters.AddWithValue("?", GAL)
+                        cmdEvent.Parameters.AddWithValue("?", eventnaam)
                         dr = cmdEvent.ExecuteReader
                         Dim dln As String = ""
                         If dr.Read() Then dln = dr("pouledln")
@@ -161,7 +161,6 @@ Module modGetMatchActions
             ' lftcatklasserondes.
             SQL &= "left join lftcatklasserondes lft On (lft.klasse=pi.klasse+1 And lft.lftcat=pi.leeftijdcategorie+1))) "
             SQL &= "left join toernooiindexpss TP on TP.volgnummer=tx.volgnummer "
-            'Added for using Startnummer rather than GAL   
             If der_datum <> "" Then
                 ' Access date literals between # are read month-first, hence MM/dd/yyyy.
                 SQL &= "where categorie='" & categoriegroep & "' and SpeelDatum =#" & Format(dag_datum, "MM/dd/yyyy") & "#"
@@ -190,7 +189,7 @@ Module modGetMatchActions
             Else
                 '-->JSON    
 
-                Dim JSCON_DATA As New All_JSON_Classes.JSON_Container
+                Dim JSON_DATA As New All_JSON_Classes.JSON_Container
                 Dim data As New List(Of Object)
                 Dim included As New List(Of Object)
                 Dim lijstMatch As New List(Of JSON_Match)
@@ -216,15 +215,15 @@ Module modGetMatchActions
                             Dim planned_start As String = drMatch("partijstart") & ""
                             ' A match with no planned start is shown at 09:00.
                             If planned_start = "" Then planned_start = "09:00"
-                            Dim MatchEvent As String = drMatch("rondenaam").ToString
+                            Dim rondecode As String = drMatch("rondenaam").ToString
                             Dim MatchConfiguration As String = ""
                             ' The configuration id is the match code plus the round settings GUID
                             ' for the phase: F for the final, HF for the semi final, the general
                             ' one otherwise.
-                            If MatchEvent = "F" Then
+                            If rondecode = "F" Then
                                 MatchConfiguration = Partijcode(drMatch("speeltijd").ToString()) & "_" & drMatch("GUID_lftklasserondesF")
                             Else
-                                If MatchEvent = "HF" Then
+                                If rondecode = "HF" Then
                                     MatchConfiguration = Partijcode(drMatch("speeltijd").ToString()) & "_" & drMatch("GUID_lftklasserondesHF")
                                 Else
                                     MatchConfiguration = Partijcode(drMatch("speeltijd").ToString()) & "_" & drMatch("GUID_lftklasserondes")
@@ -274,19 +273,17 @@ Module modGetMatchActions
                                 New JSON_Participant With {.type = "participants", .id = S2, .attributes = GetParticipantAttributes(S2, Nothing, Nothing)}}
                             included_objects.Add(New JSON_RefereeAssignment With {.type = "match-referee-assignments", .id = Partijcode(drMatch("speeltijd").ToString), .attributes = GetRefereeAssignmentAttributes(RefereeAssignment, Nothing, Nothing, False, True)})
                             'included containing the related objects
-                            Dim lstIncluded As List(Of Object)
-                            lstIncluded = included_objects
                             data.Add(jsonMatch)
                             ' Each match adds its own list, so included holds one nested list per
                             ' match in the same order as data. Competitors shared between matches
                             ' appear again in each list.
-                            included.Add(lstIncluded)
+                            included.Add(included_objects)
 
                             cntr += 1
                         End While
                     End With
-                    JSCON_DATA.data = data
-                    JSCON_DATA.included = included
+                    JSON_DATA.data = data
+                    JSON_DATA.included = included
 
                     dr.Close()
                     Try
@@ -296,7 +293,7 @@ Module modGetMatchActions
 
                 End If
 
-                Return CleanUpJSON(JSCON_DATA)
+                Return CleanUpJSON(JSON_DATA)
             End If
         Catch ex As Exception
             ' Any failure logs the base exception and returns Nothing instead of a status text.
