@@ -17,7 +17,7 @@ Module modFuncties
     ''' the Info icon, and the clicked result is returned only for Question, otherwise
     ''' DialogResult.None.
     ''' </summary>
-    Public Function TKW_msgbox(tekst As String, Optional style As MsgBoxStyle = 0, Optional caption As String = "") As DialogResult
+    Public Function TKW_msgbox(tekst As String, Optional style As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional caption As String = "") As DialogResult
         Dim res As DialogResult
         RadMessageBox.SetThemeName(WS_Main_public.ThemeName)
         RadMessageBox.Instance.MinimumSize = New Size(100, 100)
