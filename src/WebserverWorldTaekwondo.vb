@@ -953,9 +953,9 @@ Module WebserverWorldTaekwondo
 
                 'Get filter information from request to filter at writing result file.
                 Try
-                    For loop654 = 0 To vrdata.Length - 1
-                        If InStr(vrdata(loop654), "filter") <> 0 Then
-                            FilterList.Add(Replace(vrdata(loop654), "filter=", ""))
+                    For i = 0 To vrdata.Length - 1
+                        If InStr(vrdata(i), "filter") <> 0 Then
+                            FilterList.Add(Replace(vrdata(i), "filter=", ""))
                         End If
                     Next
                 Catch ex As Exception
@@ -964,11 +964,11 @@ Module WebserverWorldTaekwondo
 
                 'Get include information from request to filter at writing result file.
                 Try
-                    For loop654 = 0 To vrdata.Length - 1
-                        If InStr(vrdata(loop654), "include") <> 0 Then
-                            IncludeItems = Split(vrdata(loop654), "&")
-                            For loop5634 = 0 To IncludeItems.Length - 1
-                                IncludeList.Add(Replace(IncludeItems(loop5634), "include=", ""))
+                    For i = 0 To vrdata.Length - 1
+                        If InStr(vrdata(i), "include") <> 0 Then
+                            IncludeItems = Split(vrdata(i), "&")
+                            For j = 0 To IncludeItems.Length - 1
+                                IncludeList.Add(Replace(IncludeItems(j), "include=", ""))
                             Next
                         End If
                     Next
@@ -978,9 +978,9 @@ Module WebserverWorldTaekwondo
 
                 'Get sort information from request to sort at writing result file.
                 Try
-                    For loop654 = 0 To vrdata.Length - 1
-                        If InStr(vrdata(loop654), "sort") <> 0 Then
-                            SortingList.Add(Replace(vrdata(loop654), "sort=", ""))
+                    For i = 0 To vrdata.Length - 1
+                        If InStr(vrdata(i), "sort") <> 0 Then
+                            SortingList.Add(Replace(vrdata(i), "sort=", ""))
                         End If
                     Next
                 Catch ex As Exception
