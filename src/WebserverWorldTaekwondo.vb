@@ -909,15 +909,15 @@ Module WebserverWorldTaekwondo
                 receivedata = ""
                 respbody = "HTTP/1.1 200 OK"
 
-                Dim responseBytesLength As Byte() = Encoding.UTF8.GetBytes(respbody)
-                If responseBytesLength.Length > 0 Then
+                Dim responseBytes As Byte() = Encoding.UTF8.GetBytes(respbody)
+                If responseBytes.Length > 0 Then
                     With context.Response
                         .StatusCode = 200
                         .ContentType = "Application/json"
-                        .ContentLength64 = responseBytesLength.Length
+                        .ContentLength64 = responseBytes.Length
                         .StatusDescription = "200 OK"
                         .AddHeader("x-api-key", "YOUR_API_KEY")
-                        .OutputStream.Write(responseBytesLength, 0, responseBytesLength.Length)
+                        .OutputStream.Write(responseBytes, 0, responseBytes.Length)
                         .OutputStream.Flush()
                         .OutputStream.Close()
                     End With
@@ -1068,14 +1068,14 @@ Module WebserverWorldTaekwondo
                     respbody = ""
                 End If
 
-                Dim responseBytesLength As Byte() = System.Text.Encoding.Default.GetBytes(respbody)
-                If responseBytesLength.Length > 0 Then
+                Dim responseBytes As Byte() = System.Text.Encoding.Default.GetBytes(respbody)
+                If responseBytes.Length > 0 Then
                     With context.Response
                         .StatusCode = 200
                         .ContentType = "Application/vnd.api+json"
-                        .ContentLength64 = responseBytesLength.Length
+                        .ContentLength64 = responseBytes.Length
                         .AddHeader("x-api-key", "YOUR_API_KEY")
-                        .OutputStream.Write(responseBytesLength, 0, responseBytesLength.Length)
+                        .OutputStream.Write(responseBytes, 0, responseBytes.Length)
                         .OutputStream.Flush()
                         .OutputStream.Close()
                     End With
