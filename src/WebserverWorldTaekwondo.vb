@@ -423,22 +423,22 @@ Module WebserverWorldTaekwondo
                             If actiontitle = "INTERMEDIATE" Then
                                 'Resultaat ophalen
                                 Roundname = jdata("attributes")("round").ToString()
-                                Dim Redname As String = jdata("attributes")("round").ToString() & "Blue"
-                                Dim Bluename As String = jdata("attributes")("round").ToString() & "Red"
+                                Dim Bluename As String = jdata("attributes")("round").ToString() & "Blue"
+                                Dim Redname As String = jdata("attributes")("round").ToString() & "Red"
                                 Dim ScoreBlue As String = jdata("attributes")("score")("home").ToString()
                                 Dim scorered = jdata("attributes")("score")("away").ToString()
                                 Dim warningsblue As String = jdata("attributes")("penalties")("home").ToString()
                                 Dim warningsred As String = jdata("attributes")("penalties")("away").ToString()
                                 Dim wintyperound As String = jdata("attributes")("result")("decision").ToString()
-                                Dim wintypered = jdata("attributes")("result")("homeType").ToString()
-                                Dim wintypeBlue = jdata("attributes")("result")("awayType").ToString()
+                                Dim wintypeblue = jdata("attributes")("result")("homeType").ToString()
+                                Dim wintypered = jdata("attributes")("result")("awayType").ToString()
                                 If wintyperound = Nothing Then wintyperound = "R-PTF"
                                 If ScoreBlue = scorered Then wintyperound = "R-SUP"
 
                                 If Roundname = 1 Then
                                     SD.IntermediateResult = 1
                                     SD.ResultRound1 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
-                                    If wintypered = "WIN" Then
+                                    If wintypeblue = "WIN" Then
                                         SD.resultRound1Backcolor = Color.Blue
                                     Else
                                         SD.resultRound1Backcolor = Color.Red
@@ -446,7 +446,7 @@ Module WebserverWorldTaekwondo
                                 ElseIf Roundname = 2 Then
                                     SD.IntermediateResult = 2
                                     SD.ResultRound2 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
-                                    If wintypered = "WIN" Then
+                                    If wintypeblue = "WIN" Then
                                         SD.ResultRound2Backcolor = Color.Blue
                                     Else
                                         SD.ResultRound2Backcolor = Color.Red
@@ -454,7 +454,7 @@ Module WebserverWorldTaekwondo
                                 ElseIf Roundname = 3 Then
                                     SD.IntermediateResult = 3
                                     SD.ResultRound3 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
-                                    If wintypered = "WIN" Then
+                                    If wintypeblue = "WIN" Then
                                         SD.ResultRound3Backcolor = Color.Blue
                                     Else
                                         SD.ResultRound3Backcolor = Color.Red
@@ -525,15 +525,15 @@ Module WebserverWorldTaekwondo
                 If status = "INTERMEDIATE" Then
                     'Resultaat ophalen
                     Dim Roundname As String = jdata("attributes")("round").ToString()
-                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
-                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
+                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
+                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
                     Dim ScoreBlueText As String = jdata("attributes")("score")("home").ToString()
                     Dim ScoreRedText = jdata("attributes")("score")("away").ToString()
                     Dim warningsblue As String = jdata("attributes")("penalties")("home").ToString()
                     Dim warningsred As String = jdata("attributes")("penalties")("away").ToString()
                     Dim wintyperound As String = jdata("attributes")("result")("decision").ToString()
-                    Dim wintypered = jdata("attributes")("result")("homeType").ToString()
-                    Dim wintypeblue = jdata("attributes")("result")("awayType").ToString()
+                    Dim wintypeblue = jdata("attributes")("result")("homeType").ToString()
+                    Dim wintypered = jdata("attributes")("result")("awayType").ToString()
                     If wintyperound = Nothing Then wintyperound = "R-PTF"
                     If ScoreBlueText = ScoreRedText Then wintyperound = "R-SUP"
 
@@ -547,12 +547,12 @@ Module WebserverWorldTaekwondo
                     Try
                         SQL = "Update toernooiindexPSS set "
                         SQL = SQL + "wintyperound" & SqlNumber(Roundname) & "='" & SqlText(wintyperound) & "' ,"
-                        SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreBlueText) & ", "
-                        SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreRedText) & ", "
-                        SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsblue) & ", "
-                        SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsred) & ", "
-                        SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "', "
-                        SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "' "
+                        SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreBlueText) & ", "
+                        SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreRedText) & ", "
+                        SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsblue) & ", "
+                        SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsred) & ", "
+                        SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "', "
+                        SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "' "
                         SQL = SQL + "where volgnummer=" & VolgNR
                         ExecuteSQL(SQL, cn)
                         Return True
@@ -568,15 +568,15 @@ Module WebserverWorldTaekwondo
                 If status = "UNCONFIRMED" Then
                     'Resultaat ophalen
                     Dim Roundname As String = jdata("attributes")("round").ToString()
-                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
-                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
+                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
+                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
                     Dim ScoreBlueText As String = jdata("attributes")("score")("home").ToString()
                     Dim ScoreRedText = jdata("attributes")("score")("away").ToString()
                     Dim warningsblue As String = jdata("attributes")("penalties")("home").ToString()
                     Dim warningsred As String = jdata("attributes")("penalties")("away").ToString()
                     Dim wintyperound As String = jdata("attributes")("result")("decision").ToString()
-                    Dim wintypered = jdata("attributes")("result")("homeType").ToString()
-                    Dim wintypeblue = jdata("attributes")("result")("awayType").ToString()
+                    Dim wintypeblue = jdata("attributes")("result")("homeType").ToString()
+                    Dim wintypered = jdata("attributes")("result")("awayType").ToString()
                     If wintyperound = Nothing Then wintyperound = "PTF"
                     If ScoreBlueText = ScoreRedText Then wintyperound = "SUP"
 
@@ -589,12 +589,12 @@ Module WebserverWorldTaekwondo
                         Try
                             SQL = "Update toernooiindexPSS set "
                             SQL = SQL + "wintyperound" & SqlNumber(Roundname) & "='" & SqlText(wintyperound) & "' ,"
-                            SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreBlueText) & ", "
-                            SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreRedText) & ", "
-                            SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsblue) & ", "
-                            SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsred) & ", "
-                            SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "', "
-                            SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "' "
+                            SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreBlueText) & ", "
+                            SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreRedText) & ", "
+                            SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsblue) & ", "
+                            SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsred) & ", "
+                            SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "', "
+                            SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "' "
                             SQL = SQL + "where volgnummer=" & VolgNR
                             ExecuteSQL(SQL, cn)
                             Return True
