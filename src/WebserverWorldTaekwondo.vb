@@ -181,7 +181,7 @@ Module WebserverWorldTaekwondo
         Try
             If Not IsNothing(jdata) Then
                 Dim actiontitle As String = ""
-                Dim Roundname As String
+                Dim RoundNumber As String
 
                 If Not IsNothing(jdata("attributes")("action")) Then
                     actiontitle = jdata("attributes")("action").ToString()
@@ -422,7 +422,7 @@ Module WebserverWorldTaekwondo
 
                             If actiontitle = "INTERMEDIATE" Then
                                 'Resultaat ophalen
-                                Roundname = jdata("attributes")("round").ToString()
+                                RoundNumber = jdata("attributes")("round").ToString()
                                 Dim Bluename As String = jdata("attributes")("round").ToString() & "Blue"
                                 Dim Redname As String = jdata("attributes")("round").ToString() & "Red"
                                 Dim ScoreBlue As String = jdata("attributes")("score")("home").ToString()
@@ -435,7 +435,7 @@ Module WebserverWorldTaekwondo
                                 If wintyperound = Nothing Then wintyperound = "R-PTF"
                                 If ScoreBlue = scorered Then wintyperound = "R-SUP"
 
-                                If Roundname = 1 Then
+                                If RoundNumber = 1 Then
                                     SD.IntermediateResult = 1
                                     SD.ResultRound1 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
                                     If wintypeblue = "WIN" Then
@@ -443,7 +443,7 @@ Module WebserverWorldTaekwondo
                                     Else
                                         SD.resultRound1Backcolor = Color.Red
                                     End If
-                                ElseIf Roundname = 2 Then
+                                ElseIf RoundNumber = 2 Then
                                     SD.IntermediateResult = 2
                                     SD.ResultRound2 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
                                     If wintypeblue = "WIN" Then
@@ -451,7 +451,7 @@ Module WebserverWorldTaekwondo
                                     Else
                                         SD.ResultRound2Backcolor = Color.Red
                                     End If
-                                ElseIf Roundname = 3 Then
+                                ElseIf RoundNumber = 3 Then
                                     SD.IntermediateResult = 3
                                     SD.ResultRound3 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
                                     If wintypeblue = "WIN" Then
@@ -524,7 +524,7 @@ Module WebserverWorldTaekwondo
             Try
                 If status = "INTERMEDIATE" Then
                     'Resultaat ophalen
-                    Dim Roundname As String = jdata("attributes")("round").ToString()
+                    Dim RoundNumber As String = jdata("attributes")("round").ToString()
                     Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
                     Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
                     Dim ScoreBlueText As String = jdata("attributes")("score")("home").ToString()
@@ -546,7 +546,7 @@ Module WebserverWorldTaekwondo
 
                     Try
                         SQL = "Update toernooiindexPSS set "
-                        SQL = SQL + "wintyperound" & SqlNumber(Roundname) & "='" & SqlText(wintyperound) & "' ,"
+                        SQL = SQL + "wintyperound" & SqlNumber(RoundNumber) & "='" & SqlText(wintyperound) & "' ,"
                         SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreBlueText) & ", "
                         SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreRedText) & ", "
                         SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsblue) & ", "
@@ -567,7 +567,7 @@ Module WebserverWorldTaekwondo
             Try
                 If status = "UNCONFIRMED" Then
                     'Resultaat ophalen
-                    Dim Roundname As String = jdata("attributes")("round").ToString()
+                    Dim RoundNumber As String = jdata("attributes")("round").ToString()
                     Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
                     Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
                     Dim ScoreBlueText As String = jdata("attributes")("score")("home").ToString()
@@ -585,10 +585,10 @@ Module WebserverWorldTaekwondo
                     SQL = "Update toernooiindexPSS set Wintype='" & SqlText(wintyperound) & "',PointsBlue=" & SqlNumber(ScoreBlueText) & ", Pointsred=" & SqlNumber(ScoreRedText) & ", warningsblue=" & SqlNumber(warningsblue) & ", warningsred=" & SqlNumber(warningsred) & " where volgnummer=" & VolgNR
                     ExecuteSQL(SQL, cn)
 
-                    If WT_Toernooitype = 4 And Roundname = 2 Then
+                    If WT_Toernooitype = 4 And RoundNumber = 2 Then
                         Try
                             SQL = "Update toernooiindexPSS set "
-                            SQL = SQL + "wintyperound" & SqlNumber(Roundname) & "='" & SqlText(wintyperound) & "' ,"
+                            SQL = SQL + "wintyperound" & SqlNumber(RoundNumber) & "='" & SqlText(wintyperound) & "' ,"
                             SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreBlueText) & ", "
                             SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreRedText) & ", "
                             SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsblue) & ", "
