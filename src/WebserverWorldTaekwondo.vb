@@ -19,7 +19,6 @@ Module WebserverWorldTaekwondo
 
 
         Webserverport = ""
-        Dim data As String = ""
 
         Try
             Webserverport = GetSetting("TP4_Webserver", "Algemeen", "WebserverWorldTaekwondo_Port", "8085")
@@ -808,7 +807,6 @@ Module WebserverWorldTaekwondo
         Dim request As String = ""
         Dim receivedata As String = ""
         Dim respbody As String = ""
-        Dim extramessage As String = ""
         Dim getmatchid As String = ""
 
         Dim fstr As FileStream = Nothing
@@ -822,7 +820,7 @@ Module WebserverWorldTaekwondo
             ' The whole body, however long it is and in however many parts it arrives.
             receivedata = New StreamReader(context.Request.InputStream, Encoding.UTF8).ReadToEnd().Replace(Chr(0), "")
 
-            Dim bytestring As Byte() = System.Text.Encoding.ASCII.GetBytes(extramessage & "/" & receivedata & vbCrLf & vbCrLf)
+            Dim bytestring As Byte() = System.Text.Encoding.ASCII.GetBytes("/" & receivedata & vbCrLf & vbCrLf)
 
             Try
                 fstr = New FileStream(My.Application.Info.DirectoryPath & "\Logging\WebserverLogging" & "-" & Format(Now, "yyyyMMdd") & ".txt", FileMode.Append)
@@ -905,7 +903,6 @@ Module WebserverWorldTaekwondo
 
                 End Select
 
-                extramessage = ""
                 receivedata = ""
                 respbody = "HTTP/1.1 200 OK"
 
@@ -1082,7 +1079,6 @@ Module WebserverWorldTaekwondo
 
                 End If
 
-                extramessage = ""
                 receivedata = ""
                 respbody = ""
                 Return True
