@@ -488,7 +488,7 @@ Module WebserverWorldTaekwondo
             If VolgNR = 0 Then
                 SQL = "Select volgnummer from toernooiindex where categorie=? and speeltijd=? and speeldatum=#" & matchdate & "#"
                 Dim cmdVolgnummer As New OleDbCommand(SQL, cn)
-                cmdVolgnummer.Parameters.AddWithValue("@categorie", Convert.ToString(main_categorie))
+                cmdVolgnummer.Parameters.AddWithValue("@categorie", main_categorie)
                 cmdVolgnummer.Parameters.AddWithValue("@speeltijd", maak_partijcode(Matchcode))
                 oread = cmdVolgnummer.ExecuteReader
                 ' An unknown match leaves VolgNR 0, and the reader is closed all the same.
