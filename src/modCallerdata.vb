@@ -34,7 +34,6 @@ Module modCallerdata
         'o = officials, f = floormanagers
         Dim winnaar As Boolean = False
         Dim verliezer As Boolean = False
-        Dim speltype As String = ""
         Dim cv2 As String = ""
         Dim cv1 As String = ""
         Dim s2 As String = ""
@@ -51,7 +50,6 @@ Module modCallerdata
         Dim dr As OleDbDataReader = Nothing
         Dim selectie As String = ""
         Dim CallerdataLine As String = ""
-        Dim dwStmt As String
 
         'Errors will be trapped
 
@@ -62,7 +60,6 @@ Module modCallerdata
         selectie = "#" & Format(CDate(WS_Main_public.cmbDatum.Text), "MM/dd/yyyy") & "#"
         selectie = Replace(selectie, "-", "/")
         selectie = Replace(selectie, ".", "/")
-        speltype = main_categorie
 
         Dim sql As New StringBuilder
         sql.Append("Select volgnummer,fullname,speeltijd,speler1,speler2,uitslag,rondenaam,partijstart,winnaar,speeltijd,origfightno,call1,call2,speelveld," &
@@ -85,7 +82,7 @@ Module modCallerdata
         ' "10300" and "10A30" as "1030A", so plain slots come before lettered ones.
         sql.Append(" order by speelveld,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc")
         Dim cmd As New OleDbCommand(sql.ToString, cn)
-        cmd.Parameters.AddWithValue("?", speltype)
+        cmd.Parameters.AddWithValue("?", main_categorie)
         dr = cmd.ExecuteReader
         If dr.HasRows Then
             With dr
@@ -133,8 +130,7 @@ Module modCallerdata
                     End If
                     'Convert origfightno to partijcode
                     If dr("origfightno") & "" <> "" Then
-                        dwStmt = dr("origfightno").ToString
-                        partijcodeWaarde = Partijcode(dwStmt)
+                        partijcodeWaarde = Partijcode(dr("origfightno").ToString)
                     Else
                         partijcodeWaarde = ""
                     End If
