@@ -30,8 +30,8 @@ Module modCallerdata
     End Sub
 
     Public Function RetrieveCallerdata(court As Integer, type As String) As String
-        'output is afhankelijk van type: 
-        'o = officials, f = floormanagers
+        'type names the reader: o = officials, f = floormanagers.
+        'The output is the same for every type.
         Dim winnaar As Boolean = False
         Dim verliezer As Boolean = False
         Dim cv2 As String = ""
@@ -46,7 +46,6 @@ Module modCallerdata
         ' an earlier row.
         On Error GoTo CookieError
 
-        Dim topsort As String = ""
         Dim dr As OleDbDataReader = Nothing
         Dim selectie As String = ""
         Dim CallerdataLine As String = ""
@@ -73,11 +72,6 @@ Module modCallerdata
         ' Date and court are inlined; category is the only OleDb parameter, bound by position.
         sql.Append(" where ti.speeldatum=" & selectie & " And speelveld = " & court & " and categorie = ? ")
 
-        If type = "o" Then
-            topsort.Append(" "c)
-        ElseIf type = "f" Then
-            topsort.Append(" "c)
-        End If
         ' Sorts by time with the sub-slot character last, and ":" mapped to "0": "10:30" sorts as
         ' "10300" and "10A30" as "1030A", so plain slots come before lettered ones.
         sql.Append(" order by speelveld,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc")
