@@ -32,8 +32,8 @@ Module modCallerdata
     Public Function RetrieveCallerdata(court As Integer, type As String) As String
         'type names the reader: o = officials, f = floormanagers.
         'The output is the same for every type.
-        Dim winnaar As Boolean = False
-        Dim verliezer As Boolean = False
+        Dim call1 As Boolean = False
+        Dim call2 As Boolean = False
         Dim cv2 As String = ""
         Dim cv1 As String = ""
         Dim s2 As String = ""
@@ -112,15 +112,15 @@ Module modCallerdata
                         s2 = "Not yet known"
                         cv2 = ""
                     End If
-                    winnaar = dr("call1")
-                    If winnaar = True Then
-                        winnaar = True
-                    Else : winnaar = False
+                    call1 = dr("call1")
+                    If call1 = True Then
+                        call1 = True
+                    Else : call1 = False
                     End If
-                    verliezer = dr("call2")
-                    If verliezer = True Then
-                        verliezer = True
-                    Else : verliezer = False
+                    call2 = dr("call2")
+                    If call2 = True Then
+                        call2 = True
+                    Else : call2 = False
                     End If
                     'Convert origfightno to partijcode
                     If dr("origfightno") & "" <> "" Then
@@ -135,7 +135,7 @@ Module modCallerdata
                                         s1 & ";" & s2 & ";" & cv1 & ";" & cv2 & ";" & (dr("l1vlag")) & ";" & (dr("l2vlag")) & ";" &
                                         dr("Fullname") & ";" & dr("Uitslag") & ";" & dr("partijstart") & ";" & Ronde & ";" &
                                         (IIf(dr("Winnaar") = "1", "B", IIf(dr("Winnaar") = "2", "R", ""))) & ";" & Wintype & ";" & dr("Speelveld") & ";" &
-                                        "0" & ";" & winnaar & ";" & verliezer & ";" & Format(TimeOfDay, "HH:mm:ss") & ";" & partijcodeWaarde & ";" & aantal_velden.ToString & ";"
+                                        "0" & ";" & call1 & ";" & call2 & ";" & Format(TimeOfDay, "HH:mm:ss") & ";" & partijcodeWaarde & ";" & aantal_velden.ToString & ";"
 
                     ' Rows are separated by CR only; one CRLF follows the last row.
                     Callerdata(court) = Callerdata(court) & CallerdataLine & Chr(13)
