@@ -44,7 +44,7 @@ Module modCallerdata
 
         ' Any error is logged and ends the function with "", so no line is built from the values of
         ' an earlier row.
-        On Error GoTo CookieError
+        On Error GoTo CallerdataError
 
         Dim dr As OleDbDataReader = Nothing
         Dim selectie As String = ""
@@ -149,7 +149,7 @@ Module modCallerdata
         dr.Close()
         Exit Function
 
-CookieError:
+CallerdataError:
         LogError("Callerdata court " & court & ": " & Err.Description)
         If dr IsNot Nothing Then dr.Close()
 
