@@ -812,7 +812,6 @@ Module WebserverWorldTaekwondo
         Dim fstr As FileStream = Nothing
         Try
 
-            Dim request1 As HttpListenerRequest = context.Request
             receivedata = ""
 
             Dim clientip As String = context.Request.RemoteEndPoint.ToString
@@ -835,7 +834,7 @@ Module WebserverWorldTaekwondo
                 End Try
 
             End Try
-            request = request1.RawUrl
+            request = context.Request.RawUrl
 
             If showdatawt = True Then
                 WS_Main_public.txtCommunication.Invoke(New Action(Sub()
