@@ -23,7 +23,7 @@ Module WebserverCallerdata
         Try
             Port = GetSetting("TP4_Webserver", "Algemeen", "Callerdata_PORT", "8087")
             ServerCallerdata = New Webserver2.SimpleWebServer2("http://+:" & Port & "/")
-            'Handle the event of the httpclient
+            'Handle the requests to the web server
             AddHandler ServerCallerdata.RequestReceived,
                 Function(ByVal sender As Object, ByVal context As System.Net.HttpListenerContext) As Boolean
                     Dim Buffer(2048) As Byte
@@ -115,7 +115,7 @@ Module WebserverCallerdata
                     Return True
                 End Function
 
-            ' Start the httpclient
+            ' Start the web server
             ServerCallerdata.ServerStart()
 
         Catch ex As Exception
