@@ -19,7 +19,6 @@ Module WebserverWorldTaekwondo
 
 
         Webserverport = ""
-        Dim data As String = ""
 
         Try
             Webserverport = GetSetting("TP4_Webserver", "Algemeen", "WebserverWorldTaekwondo_Port", "8085")
@@ -181,7 +180,7 @@ Module WebserverWorldTaekwondo
         Try
             If Not IsNothing(jdata) Then
                 Dim actiontitle As String = ""
-                Dim Roundname As String
+                Dim RoundNumber As String
 
                 If Not IsNothing(jdata("attributes")("action")) Then
                     actiontitle = jdata("attributes")("action").ToString()
@@ -422,39 +421,39 @@ Module WebserverWorldTaekwondo
 
                             If actiontitle = "INTERMEDIATE" Then
                                 'Resultaat ophalen
-                                Roundname = jdata("attributes")("round").ToString()
-                                Dim Redname As String = jdata("attributes")("round").ToString() & "Blue"
-                                Dim Bluename As String = jdata("attributes")("round").ToString() & "Red"
+                                RoundNumber = jdata("attributes")("round").ToString()
+                                Dim Bluename As String = jdata("attributes")("round").ToString() & "Blue"
+                                Dim Redname As String = jdata("attributes")("round").ToString() & "Red"
                                 Dim ScoreBlue As String = jdata("attributes")("score")("home").ToString()
                                 Dim scorered = jdata("attributes")("score")("away").ToString()
                                 Dim warningsblue As String = jdata("attributes")("penalties")("home").ToString()
                                 Dim warningsred As String = jdata("attributes")("penalties")("away").ToString()
                                 Dim wintyperound As String = jdata("attributes")("result")("decision").ToString()
-                                Dim wintypered = jdata("attributes")("result")("homeType").ToString()
-                                Dim wintypeBlue = jdata("attributes")("result")("awayType").ToString()
+                                Dim wintypeblue = jdata("attributes")("result")("homeType").ToString()
+                                Dim wintypered = jdata("attributes")("result")("awayType").ToString()
                                 If wintyperound = Nothing Then wintyperound = "R-PTF"
                                 If ScoreBlue = scorered Then wintyperound = "R-SUP"
 
-                                If Roundname = 1 Then
+                                If RoundNumber = 1 Then
                                     SD.IntermediateResult = 1
                                     SD.ResultRound1 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
-                                    If wintypered = "WIN" Then
+                                    If wintypeblue = "WIN" Then
                                         SD.resultRound1Backcolor = Color.Blue
                                     Else
                                         SD.resultRound1Backcolor = Color.Red
                                     End If
-                                ElseIf Roundname = 2 Then
+                                ElseIf RoundNumber = 2 Then
                                     SD.IntermediateResult = 2
                                     SD.ResultRound2 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
-                                    If wintypered = "WIN" Then
+                                    If wintypeblue = "WIN" Then
                                         SD.ResultRound2Backcolor = Color.Blue
                                     Else
                                         SD.ResultRound2Backcolor = Color.Red
                                     End If
-                                ElseIf Roundname = 3 Then
+                                ElseIf RoundNumber = 3 Then
                                     SD.IntermediateResult = 3
                                     SD.ResultRound3 = ScoreBlue & "-" & scorered & Space(1) & "(" & wintyperound & ")"
-                                    If wintypered = "WIN" Then
+                                    If wintypeblue = "WIN" Then
                                         SD.ResultRound3Backcolor = Color.Blue
                                     Else
                                         SD.ResultRound3Backcolor = Color.Red
@@ -489,7 +488,7 @@ Module WebserverWorldTaekwondo
             If VolgNR = 0 Then
                 SQL = "Select volgnummer from toernooiindex where categorie=? and speeltijd=? and speeldatum=#" & matchdate & "#"
                 Dim cmdVolgnummer As New OleDbCommand(SQL, cn)
-                cmdVolgnummer.Parameters.AddWithValue("@categorie", Convert.ToString(main_categorie))
+                cmdVolgnummer.Parameters.AddWithValue("@categorie", main_categorie)
                 cmdVolgnummer.Parameters.AddWithValue("@speeltijd", maak_partijcode(Matchcode))
                 oread = cmdVolgnummer.ExecuteReader
                 ' An unknown match leaves VolgNR 0, and the reader is closed all the same.
@@ -524,16 +523,16 @@ Module WebserverWorldTaekwondo
             Try
                 If status = "INTERMEDIATE" Then
                     'Resultaat ophalen
-                    Dim Roundname As String = jdata("attributes")("round").ToString()
-                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
-                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
+                    Dim RoundNumber As String = jdata("attributes")("round").ToString()
+                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
+                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
                     Dim ScoreBlueText As String = jdata("attributes")("score")("home").ToString()
                     Dim ScoreRedText = jdata("attributes")("score")("away").ToString()
                     Dim warningsblue As String = jdata("attributes")("penalties")("home").ToString()
                     Dim warningsred As String = jdata("attributes")("penalties")("away").ToString()
                     Dim wintyperound As String = jdata("attributes")("result")("decision").ToString()
-                    Dim wintypered = jdata("attributes")("result")("homeType").ToString()
-                    Dim wintypeblue = jdata("attributes")("result")("awayType").ToString()
+                    Dim wintypeblue = jdata("attributes")("result")("homeType").ToString()
+                    Dim wintypered = jdata("attributes")("result")("awayType").ToString()
                     If wintyperound = Nothing Then wintyperound = "R-PTF"
                     If ScoreBlueText = ScoreRedText Then wintyperound = "R-SUP"
 
@@ -546,13 +545,13 @@ Module WebserverWorldTaekwondo
 
                     Try
                         SQL = "Update toernooiindexPSS set "
-                        SQL = SQL + "wintyperound" & SqlNumber(Roundname) & "='" & SqlText(wintyperound) & "' ,"
-                        SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreBlueText) & ", "
-                        SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreRedText) & ", "
-                        SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsblue) & ", "
-                        SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsred) & ", "
-                        SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "', "
-                        SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "' "
+                        SQL = SQL + "wintyperound" & SqlNumber(RoundNumber) & "='" & SqlText(wintyperound) & "' ,"
+                        SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreBlueText) & ", "
+                        SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreRedText) & ", "
+                        SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsblue) & ", "
+                        SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsred) & ", "
+                        SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "', "
+                        SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "' "
                         SQL = SQL + "where volgnummer=" & VolgNR
                         ExecuteSQL(SQL, cn)
                         Return True
@@ -567,16 +566,16 @@ Module WebserverWorldTaekwondo
             Try
                 If status = "UNCONFIRMED" Then
                     'Resultaat ophalen
-                    Dim Roundname As String = jdata("attributes")("round").ToString()
-                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
-                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
+                    Dim RoundNumber As String = jdata("attributes")("round").ToString()
+                    Dim Bluename As String = SqlNumber(jdata("attributes")("round").ToString()) & "Blue"
+                    Dim Redname As String = SqlNumber(jdata("attributes")("round").ToString()) & "Red"
                     Dim ScoreBlueText As String = jdata("attributes")("score")("home").ToString()
                     Dim ScoreRedText = jdata("attributes")("score")("away").ToString()
                     Dim warningsblue As String = jdata("attributes")("penalties")("home").ToString()
                     Dim warningsred As String = jdata("attributes")("penalties")("away").ToString()
                     Dim wintyperound As String = jdata("attributes")("result")("decision").ToString()
-                    Dim wintypered = jdata("attributes")("result")("homeType").ToString()
-                    Dim wintypeblue = jdata("attributes")("result")("awayType").ToString()
+                    Dim wintypeblue = jdata("attributes")("result")("homeType").ToString()
+                    Dim wintypered = jdata("attributes")("result")("awayType").ToString()
                     If wintyperound = Nothing Then wintyperound = "PTF"
                     If ScoreBlueText = ScoreRedText Then wintyperound = "SUP"
 
@@ -585,16 +584,16 @@ Module WebserverWorldTaekwondo
                     SQL = "Update toernooiindexPSS set Wintype='" & SqlText(wintyperound) & "',PointsBlue=" & SqlNumber(ScoreBlueText) & ", Pointsred=" & SqlNumber(ScoreRedText) & ", warningsblue=" & SqlNumber(warningsblue) & ", warningsred=" & SqlNumber(warningsred) & " where volgnummer=" & VolgNR
                     ExecuteSQL(SQL, cn)
 
-                    If WT_Toernooitype = 4 And Roundname = 2 Then
+                    If WT_Toernooitype = 4 And RoundNumber = 2 Then
                         Try
                             SQL = "Update toernooiindexPSS set "
-                            SQL = SQL + "wintyperound" & SqlNumber(Roundname) & "='" & SqlText(wintyperound) & "' ,"
-                            SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreBlueText) & ", "
-                            SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreRedText) & ", "
-                            SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsblue) & ", "
-                            SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsred) & ", "
-                            SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "', "
-                            SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "' "
+                            SQL = SQL + "wintyperound" & SqlNumber(RoundNumber) & "='" & SqlText(wintyperound) & "' ,"
+                            SQL = SQL + "intermediate" & Bluename & "=" & SqlNumber(ScoreBlueText) & ", "
+                            SQL = SQL + "intermediate" & Redname & "=" & SqlNumber(ScoreRedText) & ", "
+                            SQL = SQL + "Warnings" & Bluename & "=" & SqlNumber(warningsblue) & ", "
+                            SQL = SQL + "Warnings" & Redname & "=" & SqlNumber(warningsred) & ", "
+                            SQL = SQL + "Wintype" & Bluename & "='" & SqlText(wintypeblue) & "', "
+                            SQL = SQL + "Wintype" & Redname & "='" & SqlText(wintypered) & "' "
                             SQL = SQL + "where volgnummer=" & VolgNR
                             ExecuteSQL(SQL, cn)
                             Return True
@@ -808,13 +807,11 @@ Module WebserverWorldTaekwondo
         Dim request As String = ""
         Dim receivedata As String = ""
         Dim respbody As String = ""
-        Dim extramessage As String = ""
         Dim getmatchid As String = ""
 
         Dim fstr As FileStream = Nothing
         Try
 
-            Dim request1 As HttpListenerRequest = context.Request
             receivedata = ""
 
             Dim clientip As String = context.Request.RemoteEndPoint.ToString
@@ -822,7 +819,7 @@ Module WebserverWorldTaekwondo
             ' The whole body, however long it is and in however many parts it arrives.
             receivedata = New StreamReader(context.Request.InputStream, Encoding.UTF8).ReadToEnd().Replace(Chr(0), "")
 
-            Dim bytestring As Byte() = System.Text.Encoding.ASCII.GetBytes(extramessage & "/" & receivedata & vbCrLf & vbCrLf)
+            Dim bytestring As Byte() = System.Text.Encoding.ASCII.GetBytes("/" & receivedata & vbCrLf & vbCrLf)
 
             Try
                 fstr = New FileStream(My.Application.Info.DirectoryPath & "\Logging\WebserverLogging" & "-" & Format(Now, "yyyyMMdd") & ".txt", FileMode.Append)
@@ -837,7 +834,7 @@ Module WebserverWorldTaekwondo
                 End Try
 
             End Try
-            request = request1.RawUrl
+            request = context.Request.RawUrl
 
             If showdatawt = True Then
                 WS_Main_public.txtCommunication.Invoke(New Action(Sub()
@@ -905,19 +902,18 @@ Module WebserverWorldTaekwondo
 
                 End Select
 
-                extramessage = ""
                 receivedata = ""
                 respbody = "HTTP/1.1 200 OK"
 
-                Dim responseBytesLength As Byte() = Encoding.UTF8.GetBytes(respbody)
-                If responseBytesLength.Length > 0 Then
+                Dim responseBytes As Byte() = Encoding.UTF8.GetBytes(respbody)
+                If responseBytes.Length > 0 Then
                     With context.Response
                         .StatusCode = 200
                         .ContentType = "Application/json"
-                        .ContentLength64 = responseBytesLength.Length
+                        .ContentLength64 = responseBytes.Length
                         .StatusDescription = "200 OK"
                         .AddHeader("x-api-key", "YOUR_API_KEY")
-                        .OutputStream.Write(responseBytesLength, 0, responseBytesLength.Length)
+                        .OutputStream.Write(responseBytes, 0, responseBytes.Length)
                         .OutputStream.Flush()
                         .OutputStream.Close()
                     End With
@@ -953,9 +949,9 @@ Module WebserverWorldTaekwondo
 
                 'Get filter information from request to filter at writing result file.
                 Try
-                    For loop654 = 0 To vrdata.Length - 1
-                        If InStr(vrdata(loop654), "filter") <> 0 Then
-                            FilterList.Add(Replace(vrdata(loop654), "filter=", ""))
+                    For i = 0 To vrdata.Length - 1
+                        If InStr(vrdata(i), "filter") <> 0 Then
+                            FilterList.Add(Replace(vrdata(i), "filter=", ""))
                         End If
                     Next
                 Catch ex As Exception
@@ -964,11 +960,11 @@ Module WebserverWorldTaekwondo
 
                 'Get include information from request to filter at writing result file.
                 Try
-                    For loop654 = 0 To vrdata.Length - 1
-                        If InStr(vrdata(loop654), "include") <> 0 Then
-                            IncludeItems = Split(vrdata(loop654), "&")
-                            For loop5634 = 0 To IncludeItems.Length - 1
-                                IncludeList.Add(Replace(IncludeItems(loop5634), "include=", ""))
+                    For i = 0 To vrdata.Length - 1
+                        If InStr(vrdata(i), "include") <> 0 Then
+                            IncludeItems = Split(vrdata(i), "&")
+                            For j = 0 To IncludeItems.Length - 1
+                                IncludeList.Add(Replace(IncludeItems(j), "include=", ""))
                             Next
                         End If
                     Next
@@ -978,9 +974,9 @@ Module WebserverWorldTaekwondo
 
                 'Get sort information from request to sort at writing result file.
                 Try
-                    For loop654 = 0 To vrdata.Length - 1
-                        If InStr(vrdata(loop654), "sort") <> 0 Then
-                            SortingList.Add(Replace(vrdata(loop654), "sort=", ""))
+                    For i = 0 To vrdata.Length - 1
+                        If InStr(vrdata(i), "sort") <> 0 Then
+                            SortingList.Add(Replace(vrdata(i), "sort=", ""))
                         End If
                     Next
                 Catch ex As Exception
@@ -1068,21 +1064,20 @@ Module WebserverWorldTaekwondo
                     respbody = ""
                 End If
 
-                Dim responseBytesLength As Byte() = System.Text.Encoding.Default.GetBytes(respbody)
-                If responseBytesLength.Length > 0 Then
+                Dim responseBytes As Byte() = System.Text.Encoding.Default.GetBytes(respbody)
+                If responseBytes.Length > 0 Then
                     With context.Response
                         .StatusCode = 200
                         .ContentType = "Application/vnd.api+json"
-                        .ContentLength64 = responseBytesLength.Length
+                        .ContentLength64 = responseBytes.Length
                         .AddHeader("x-api-key", "YOUR_API_KEY")
-                        .OutputStream.Write(responseBytesLength, 0, responseBytesLength.Length)
+                        .OutputStream.Write(responseBytes, 0, responseBytes.Length)
                         .OutputStream.Flush()
                         .OutputStream.Close()
                     End With
 
                 End If
 
-                extramessage = ""
                 receivedata = ""
                 respbody = ""
                 Return True

@@ -30,11 +30,10 @@ Module modCallerdata
     End Sub
 
     Public Function RetrieveCallerdata(court As Integer, type As String) As String
-        'output is afhankelijk van type: 
-        'o = officials, f = floormanagers
-        Dim winnaar As Boolean = False
-        Dim verliezer As Boolean = False
-        Dim speltype As String = ""
+        'type names the reader: o = officials, f = floormanagers.
+        'The output is the same for every type.
+        Dim call1 As Boolean = False
+        Dim call2 As Boolean = False
         Dim cv2 As String = ""
         Dim cv1 As String = ""
         Dim s2 As String = ""
@@ -45,13 +44,11 @@ Module modCallerdata
 
         ' Any error is logged and ends the function with "", so no line is built from the values of
         ' an earlier row.
-        On Error GoTo CookieError
+        On Error GoTo CallerdataError
 
-        Dim topsort As String = ""
         Dim dr As OleDbDataReader = Nothing
         Dim selectie As String = ""
         Dim CallerdataLine As String = ""
-        Dim dwStmt As String
 
         'Errors will be trapped
 
@@ -62,7 +59,6 @@ Module modCallerdata
         selectie = "#" & Format(CDate(WS_Main_public.cmbDatum.Text), "MM/dd/yyyy") & "#"
         selectie = Replace(selectie, "-", "/")
         selectie = Replace(selectie, ".", "/")
-        speltype = main_categorie
 
         Dim sql As New StringBuilder
         sql.Append("Select volgnummer,fullname,speeltijd,speler1,speler2,uitslag,rondenaam,partijstart,winnaar,speeltijd,origfightno,call1,call2,speelveld," &
@@ -76,16 +72,11 @@ Module modCallerdata
         ' Date and court are inlined; category is the only OleDb parameter, bound by position.
         sql.Append(" where ti.speeldatum=" & selectie & " And speelveld = " & court & " and categorie = ? ")
 
-        If type = "o" Then
-            topsort.Append(" "c)
-        ElseIf type = "f" Then
-            topsort.Append(" "c)
-        End If
         ' Sorts by time with the sub-slot character last, and ":" mapped to "0": "10:30" sorts as
         ' "10300" and "10A30" as "1030A", so plain slots come before lettered ones.
         sql.Append(" order by speelveld,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc")
         Dim cmd As New OleDbCommand(sql.ToString, cn)
-        cmd.Parameters.AddWithValue("?", speltype)
+        cmd.Parameters.AddWithValue("?", main_categorie)
         dr = cmd.ExecuteReader
         If dr.HasRows Then
             With dr
@@ -121,20 +112,19 @@ Module modCallerdata
                         s2 = "Not yet known"
                         cv2 = ""
                     End If
-                    winnaar = dr("call1")
-                    If winnaar = True Then
-                        winnaar = True
-                    Else : winnaar = False
+                    call1 = dr("call1")
+                    If call1 = True Then
+                        call1 = True
+                    Else : call1 = False
                     End If
-                    verliezer = dr("call2")
-                    If verliezer = True Then
-                        verliezer = True
-                    Else : verliezer = False
+                    call2 = dr("call2")
+                    If call2 = True Then
+                        call2 = True
+                    Else : call2 = False
                     End If
                     'Convert origfightno to partijcode
                     If dr("origfightno") & "" <> "" Then
-                        dwStmt = dr("origfightno").ToString
-                        partijcodeWaarde = Partijcode(dwStmt)
+                        partijcodeWaarde = Partijcode(dr("origfightno").ToString)
                     Else
                         partijcodeWaarde = ""
                     End If
@@ -145,7 +135,7 @@ Module modCallerdata
                                         s1 & ";" & s2 & ";" & cv1 & ";" & cv2 & ";" & (dr("l1vlag")) & ";" & (dr("l2vlag")) & ";" &
                                         dr("Fullname") & ";" & dr("Uitslag") & ";" & dr("partijstart") & ";" & Ronde & ";" &
                                         (IIf(dr("Winnaar") = "1", "B", IIf(dr("Winnaar") = "2", "R", ""))) & ";" & Wintype & ";" & dr("Speelveld") & ";" &
-                                        "0" & ";" & winnaar & ";" & verliezer & ";" & Format(TimeOfDay, "HH:mm:ss") & ";" & partijcodeWaarde & ";" & aantal_velden.ToString & ";"
+                                        "0" & ";" & call1 & ";" & call2 & ";" & Format(TimeOfDay, "HH:mm:ss") & ";" & partijcodeWaarde & ";" & aantal_velden.ToString & ";"
 
                     ' Rows are separated by CR only; one CRLF follows the last row.
                     Callerdata(court) = Callerdata(court) & CallerdataLine & Chr(13)
@@ -159,7 +149,7 @@ Module modCallerdata
         dr.Close()
         Exit Function
 
-CookieError:
+CallerdataError:
         LogError("Callerdata court " & court & ": " & Err.Description)
         If dr IsNot Nothing Then dr.Close()
 
