@@ -21,11 +21,11 @@ Module modWTProtocol
         Dim filtersql As String = ""
         Dim sortersql As String = ""
         Dim datahold As String = ""
-        ' firstvar is a single double-quote character. Every JSON quote in the hand-built
+        ' quote is a single double-quote character. Every JSON quote in the hand-built
         ' templates comes from it.
-        Dim firstvar = """"
+        Dim quote = """"
         'header van alle JSON-files
-        Dim dataheader As String = "{" & firstvar & "data" & firstvar & ":["
+        Dim dataheader As String = "{" & quote & "data" & quote & ":["
         Dim dataheaderend As String = "]"
 
         WTProtocol_Matches = ""
@@ -253,14 +253,14 @@ Module modWTProtocol
                         ' Every |...| placeholder must be replaced before the row is appended,
                         ' otherwise the token text ends up in the JSON. The template's final "}"
                         ' closes the match resource.
-                        Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "matches" & firstvar & "," & firstvar &
-                            "id" & firstvar & ":" & firstvar & Partijcode(results.Item("speeltijd").ToString) & firstvar & "," & firstvar & "attributes" & firstvar & ":{|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||REL4||REL5||RELCLOSE|}"
-                        Dim cmppl1 As String = firstvar & "homeCompetitor" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "competitors" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|COMP1|" & firstvar & "}}"
-                        Dim cmppl2 As String = firstvar & "awayCompetitor" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "competitors" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|COMP2|" & firstvar & "}}"
-                        Dim evntiptcde As String = firstvar & "event" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "events" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|EVENTID|" & firstvar & "}}"
-                        Dim ssnguid As String = firstvar & "session" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "sessions" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & GUID_sessions & firstvar & "}}"
-                        Dim matchconfigurationID As String = firstvar & "matchConfiguration" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "match-configurations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|MATCHCONFIGID|" & firstvar & "}}"
-                        Dim refereeassignmentID As String = firstvar & "refereeAssignment" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "match-referee-assignments" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ASSIGNMENTID|" & firstvar & "}}"
+                        Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "matches" & quote & "," & quote &
+                            "id" & quote & ":" & quote & Partijcode(results.Item("speeltijd").ToString) & quote & "," & quote & "attributes" & quote & ":{|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||REL4||REL5||RELCLOSE|}"
+                        Dim cmppl1 As String = quote & "homeCompetitor" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote & "id" & quote & ":" & quote & "|COMP1|" & quote & "}}"
+                        Dim cmppl2 As String = quote & "awayCompetitor" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote & "id" & quote & ":" & quote & "|COMP2|" & quote & "}}"
+                        Dim evntiptcde As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
+                        Dim ssnguid As String = quote & "session" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "sessions" & quote & "," & quote & "id" & quote & ":" & quote & GUID_sessions & quote & "}}"
+                        Dim matchconfigurationID As String = quote & "matchConfiguration" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "match-configurations" & quote & "," & quote & "id" & quote & ":" & quote & "|MATCHCONFIGID|" & quote & "}}"
+                        Dim refereeassignmentID As String = quote & "refereeAssignment" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "match-referee-assignments" & quote & "," & quote & "id" & quote & ":" & quote & "|ASSIGNMENTID|" & quote & "}}"
 
                         ' Rows after the first start with a comma, so the resources form one JSON
                         ' array.
@@ -380,7 +380,7 @@ Module modWTProtocol
                         refereeassignmentID = Replace(refereeassignmentID, "|ASSIGNMENTID|", Partijcode(results.Item("speeltijd").ToString))
 
                         If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not round = "" Or Not refereeassignmentID = "" Then
-                            relations = Replace(relations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                            relations = Replace(relations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                         Else
                             relations = datahold 'zet default terug indien relations vervolled moeten worden
                         End If
@@ -445,7 +445,7 @@ Module modWTProtocol
                     ' "included" is always written.
                     If Not includes.Count = 0 Then
 
-                        Dim includedtmp As String = "," & firstvar & "included" & firstvar & ":["
+                        Dim includedtmp As String = "," & quote & "included" & quote & ":["
                         datahold = datahold & includedtmp
                         ' The comma before an include item depends on retrieved, the number of
                         ' items already written for the row, whichever includes are asked for.
@@ -576,7 +576,7 @@ Module modWTProtocol
         Dim dataheader As String = ""
         Dim dataheadernoresult As String = ""
         Dim dataheaderend As String = ""
-        Dim firstvar = """"
+        Dim quote = """"
 
         Dim nodatheader As String = ""
         Dim firstrecord As Boolean = True
@@ -585,7 +585,7 @@ Module modWTProtocol
         sorter = Addinfo
         Dim DataJSON As String
 
-        dataheadernoresult = "{" & firstvar & "data" & firstvar & ":["
+        dataheadernoresult = "{" & quote & "data" & quote & ":["
         dataheaderend = "]}"
 
         ' With nodataheader, the output is bare resources joined by commas, for use inside another
@@ -618,12 +618,12 @@ Module modWTProtocol
                 Dim teammembers As String = ""
                 Dim p1relationclose As String = ""
 
-                Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "competitors" & firstvar & "," & firstvar &
-                    "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||RELCLOSE|}"
-                Dim evntiptcde As String = firstvar & "event" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "events" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|EVENTID|" & firstvar & "}}"
+                Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote &
+                    "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||RELCLOSE|}"
+                Dim evntiptcde As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
                 Dim sessionguid As String = ""
-                Dim participantguid As String = firstvar & "participant" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
-                Dim orgguid As String = firstvar & "organization" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "organizations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
+                Dim participantguid As String = quote & "participant" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
+                Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
 
                 Dim competitor As New JSON_Competitor
                 'verplicht
@@ -693,7 +693,7 @@ Module modWTProtocol
                 ' no "}" for relationships is added below.
                 If noRelations = False Then
                     If Not orgrel = "" Or Not event1 = "" Or Not participant = "" Then
-                        cmppl = Replace(cmppl, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        cmppl = Replace(cmppl, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                     Else
                         cmppl = Replace(cmppl, "|RELATIONSHIPS|", "")
                     End If
@@ -772,9 +772,9 @@ Module modWTProtocol
         Dim sorter As String = ""
         Dim filtersql As String = ""
         Dim sortersql As String = ""
-        Dim firstvar = """"
+        Dim quote = """"
         Dim dataheaderend As String = "]}"
-        Dim dataheadernoresult As String = "{" & firstvar & "data" & firstvar & ":["
+        Dim dataheadernoresult As String = "{" & quote & "data" & quote & ":["
         Dim datahold As String = ""
         Dim firstrecord As Boolean = True
 
@@ -836,9 +836,9 @@ Module modWTProtocol
                 Do Until results.Read = False
                     If Not firstrecord Then datahold = datahold & ","
 
-                    Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar &
-                            "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
-                    Dim orgguid As String = firstvar & "organization" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "organizations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
+                    Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote &
+                            "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
+                    Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
 
                     participant = ""
 
@@ -885,7 +885,7 @@ Module modWTProtocol
 
 
                     If Not orgrel = "" Then
-                        participant = Replace(participant, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        participant = Replace(participant, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                     Else
                         participant = Replace(participant, "|RELATIONSHIPS|", "")
                     End If
@@ -919,9 +919,9 @@ Module modWTProtocol
 
                 results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
 
-                Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar &
-                        "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
-                Dim orgguid As String = firstvar & "organization" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "organizations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
+                Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote &
+                        "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
+                Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
                 Dim officialjson As New JSON_Participant
                 Do Until results.Read = False
                     participant = ""
@@ -960,7 +960,7 @@ Module modWTProtocol
 
 
                     If Not orgrel = "" Then
-                        participant = Replace(participant, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        participant = Replace(participant, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                     Else
                         participant = Replace(participant, "|RELATIONSHIPS|", "")
                     End If
@@ -1022,7 +1022,7 @@ Module modWTProtocol
         Dim filtersql As String = ""
         Dim sortersql As String = ""
 
-        Dim firstvar = """"
+        Dim quote = """"
 
         Dim firstrecord As Boolean = True
 
@@ -1047,7 +1047,7 @@ Module modWTProtocol
 
             results = New OleDb.OleDbCommand(sql, cn).ExecuteReader
 
-            Dim dataheadernoresult As String = "{" & firstvar & "data" & firstvar & ":["
+            Dim dataheadernoresult As String = "{" & quote & "data" & quote & ":["
             Dim dataheaderend As String = "]}"
             If nodataheader = False Then event1 = dataheadernoresult
 
@@ -1073,9 +1073,9 @@ Module modWTProtocol
                     '============================================================================================================
                     'Begin Event
                     '============================================================================================================
-                    Dim eventdata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "events" & firstvar & "," & firstvar &
-                        "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," &
-                        firstvar & "attributes" & firstvar & ":|JSONDATA|"
+                    Dim eventdata As String = "{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote &
+                        "id" & quote & ":" & quote & "|ID|" & quote & "," &
+                        quote & "attributes" & quote & ":|JSONDATA|"
 
                     ' As an include, the resource is closed after its attributes.
                     If UseAsInclude = True Then
@@ -1084,10 +1084,10 @@ Module modWTProtocol
 
                     ' This template has no |RELATIONSHIPS| token and always starts with the comma
                     ' and key. Its last "}" closes the event resource.
-                    Dim eventrelations As String = "," & firstvar & "Relationships" & firstvar & ":{|REL1||REL2||RELCLOSE|}"
+                    Dim eventrelations As String = "," & quote & "Relationships" & quote & ":{|REL1||REL2||RELCLOSE|}"
 
-                    Dim MedalGuid As String = firstvar & "medalWinners" & firstvar & ":" & dataheadernoresult & "|DATA|" & dataheaderend
-                    Dim MedalData As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "medalwinners" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}"
+                    Dim MedalGuid As String = quote & "medalWinners" & quote & ":" & dataheadernoresult & "|DATA|" & dataheaderend
+                    Dim MedalData As String = "{" & quote & "type" & quote & ":" & quote & "medalwinners" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}"
 
                     Dim event2 As New JSON_Event
 
@@ -1158,7 +1158,7 @@ Module modWTProtocol
                         'verwijzingen
                         participant = "" ' nog in te vullen, voorlopig niet van belang
                         If Not videosdref = "" Or Not participant = "" Then
-                            event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                            event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                             If Not videosdref = "" Then
                                 event1rel = Replace(event1rel, "|REL1|", videosdref)
                             Else
@@ -1209,7 +1209,7 @@ Module modWTProtocol
 
                     ' The data array is closed before "included". dataheaderend at the end closes
                     ' "included" and the document, so includedclose stays empty.
-                    Dim includedtmp As String = "]," & firstvar & "included" & firstvar & ":["
+                    Dim includedtmp As String = "]," & quote & "included" & quote & ":["
                     event1 = event1 & includedtmp
                     Dim fllcnt As Integer = 0
 
@@ -1286,7 +1286,7 @@ Module modWTProtocol
         Dim filtersql As String = ""
         Dim sortersql As String = ""
 
-        Dim firstvar = """"
+        Dim quote = """"
 
         Dim firstrecord As Boolean = True
 
@@ -1315,7 +1315,7 @@ Module modWTProtocol
             sql = sql & " order by lft.id asc"
             results = New OleDb.OleDbCommand(sql, cn).ExecuteReader
 
-            Dim dataheadernoresult As String = "{" & firstvar & "data" & firstvar & ":["
+            Dim dataheadernoresult As String = "{" & quote & "data" & quote & ":["
             Dim dataheaderend As String = "]}"
             If nodataheader = False Then event1 = dataheadernoresult
             ' The match lookup below always uses the date chosen on the main form.
@@ -1335,11 +1335,11 @@ Module modWTProtocol
                 '============================================================================================================
                 'Begin Event
                 '============================================================================================================
-                Dim eventdata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "match-configurations" & firstvar & "," & firstvar &
-                    "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," &
-                    firstvar & "attributes" & firstvar & ":|JSONDATA|"
+                Dim eventdata As String = "{" & quote & "type" & quote & ":" & quote & "match-configurations" & quote & "," & quote &
+                    "id" & quote & ":" & quote & "|ID|" & quote & "," &
+                    quote & "attributes" & quote & ":|JSONDATA|"
 
-                Dim eventrelations As String = "," & firstvar & "relationships" & firstvar & ":{|REL1||REL2||RELCLOSE|}"
+                Dim eventrelations As String = "," & quote & "relationships" & quote & ":{|REL1||REL2||RELCLOSE|}"
 
                 Dim matchconfig As New JSON_MatchConfiguration
                 'verplichte attributes
@@ -1550,7 +1550,7 @@ Module modWTProtocol
 
                 If Not videosdref = "" Or Not participant = "" Then
 
-                    event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                    event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                     If Not videosdref = "" Then
                         event1rel = Replace(event1rel, "|REL1|", videosdref)
                     Else
@@ -1631,13 +1631,13 @@ Module modWTProtocol
         Dim sorter As String = ""
         Dim filtersql As String = ""
         Dim sortersql As String = ""
-        Dim firstvar = """"
+        Dim quote = """"
 
         Dim firstrecord As Boolean = True
 
         WTProtocol_MedalWinners = ""
         Try
-            Dim dataheader As String = "{" & firstvar & "data" & firstvar & ":["
+            Dim dataheader As String = "{" & quote & "data" & quote & ":["
             Dim dataheaderend As String = "]}"
 
 
@@ -1651,13 +1651,13 @@ Module modWTProtocol
                 contestee1rel = ""
 
                 'verplichte attributes
-                Dim eventmatchdata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "medalWinners" & firstvar & "," & firstvar &
-                    "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA|"
+                Dim eventmatchdata As String = "{" & quote & "type" & quote & ":" & quote & "medalWinners" & quote & "," & quote &
+                    "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA|"
 
-                Dim medalGUID As String = firstvar & "medalWinners" & firstvar & ":" & dataheader & "|DATA|" & dataheaderend
-                Dim medalData As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "medalwinners" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}"
+                Dim medalGUID As String = quote & "medalWinners" & quote & ":" & dataheader & "|DATA|" & dataheaderend
+                Dim medalData As String = "{" & quote & "type" & quote & ":" & quote & "medalwinners" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}"
 
-                Dim eventinmatchrelations As String = "," & firstvar & "relationships" & firstvar & ":{|REL1||REL2||RELCLOSE|}"
+                Dim eventinmatchrelations As String = "," & quote & "relationships" & quote & ":{|REL1||REL2||RELCLOSE|}"
 
                 Dim medalw1 As New JSON_Medalwinner
                 If x = 1 Then
@@ -1689,7 +1689,7 @@ Module modWTProtocol
 
                     If Not sql = "" Or Not sql2 = "" Then
                         'need at least 1
-                        contestee1rel = Replace(eventinmatchrelations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        contestee1rel = Replace(eventinmatchrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                         If Not sql = "" Then
                             contestee1rel = Replace(contestee1rel, "|REL1|", sql)
                         Else
