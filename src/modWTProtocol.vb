@@ -6,9 +6,9 @@ Module modWTProtocol
                                        Optional includes As List(Of String) = Nothing,
                                        Optional sorting As List(Of String) = Nothing)
         Dim sql As String = ""
-        Dim ping As String = ""
-        Dim pongs As OleDb.OleDbDataReader
-        Dim pongsets As New List(Of DateTime)
+        Dim dagnummer As String = ""
+        Dim rs As OleDb.OleDbDataReader
+        Dim speeldatumlijst As New List(Of DateTime)
         Dim results As OleDb.OleDbDataReader
         Dim partijinfo As String = ""
         Dim competitor As String = ""
@@ -35,7 +35,7 @@ Module modWTProtocol
             ' leaves competitor empty.
             If IsNumeric(Addinfo) Then
                 partijinfo = Addinfo
-                ping = ""
+                dagnummer = ""
                 competitor = maak_partijcode(partijinfo)
             End If
         Catch ex As Exception
@@ -44,31 +44,31 @@ Module modWTProtocol
         '===================================================================================================================================================================================
         If InStr(Addinfo, "day", CompareMethod.Binary) <> 0 Then 'als niet getalisch, dus speelronde
             ' With "day" in Addinfo, only the single character at position 4 is read as the day
-            ' number, and the text from position 6 on is read as the match. "day3-B07" gives ping
-            ' "3" and partijinfo "B07". Days of 10 and up do not fit this layout.
-            ping = Mid(Addinfo, 4, 1)
+            ' number, and the text from position 6 on is read as the match. "day3-B07" gives
+            ' dagnummer "3" and partijinfo "B07". Days of 10 and up do not fit this layout.
+            dagnummer = Mid(Addinfo, 4, 1)
             partijinfo = Mid(Addinfo, 6)
             competitor = maak_partijcode(partijinfo)
         End If
 
         'begindatumspeelronde bepalen
-        Dim strongsd As Date
+        Dim begindatum As Date
 
         ' Dates are read in ascending order so that day N maps to the Nth row.
         sql = "Select * from dagen order by datum asc"
-        pongs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
-        If pongs.HasRows Then
-            Do Until pongs.Read = False
-                pongsets.Add(pongs("datum"))
+        rs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
+        If rs.HasRows Then
+            Do Until rs.Read = False
+                speeldatumlijst.Add(rs("datum"))
             Loop
         End If
-        pongs.Close()
-        If ping <> "" Then
+        rs.Close()
+        If dagnummer <> "" Then
             ' Day numbers count from 1 into the dagen dates in ascending order. This runs outside
             ' any Try, so a day past the end of the list, or a non-digit, raises to the caller.
-            strongsd = pongsets(CInt(ping) - 1)
+            begindatum = speeldatumlijst(CInt(dagnummer) - 1)
         Else
-            strongsd = SpeelDatum
+            begindatum = SpeelDatum
         End If
         'einde begindatum speelronde bepalen
 
@@ -110,10 +110,10 @@ Module modWTProtocol
                         Dim fullkg As String = Mid(filterparams(1), InStr(filterparams(1), "-") + 1) & "Kg"
                         fullkg = Replace(fullkg, "u", "-")
                         sql = "select * from poule_indeling where instr(fullname,'" & Replace(fullkg, "'", "''") & "') >0 "
-                        pongs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
-                        pongs.Read()
-                        Dim pouleln As String = pongs.Item("pouledln")
-                        pongs.Close()
+                        rs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
+                        rs.Read()
+                        Dim pouleln As String = rs.Item("pouledln")
+                        rs.Close()
                         filtersql = filtersql & " And dln='" & pouleln & "'"
                     End If
 
@@ -214,10 +214,10 @@ Module modWTProtocol
             ' lftcatklasserondes, hence the +1 on the poule_indeling side of the join.
             sql = sql & "left join lftcatklasserondes lft On (lft.klasse=pi.klasse+1 And lft.lftcat=pi.leeftijdcategorie+1)) "
 
-            If ping <> "" Then
+            If dagnummer <> "" Then
                 ' Access SQL reads # date literals as month/day/year, hence the fixed "MM/dd/yyyy"
                 ' format.
-                sql = sql & "where categorie='" & categoriegroep & "' and SpeelDatum =#" & Format(strongsd, "MM/dd/yyyy") & "#"
+                sql = sql & "where categorie='" & categoriegroep & "' and SpeelDatum =#" & Format(begindatum, "MM/dd/yyyy") & "#"
             Else
                 ' Without a day, the date chosen on the main form is used.
                 sql = sql & "where categorie='" & categoriegroep & "' and speeldatum=#" & ConvertDate(WS_Main_public.cmbDatum.Text) & "#"
@@ -297,9 +297,9 @@ Module modWTProtocol
                         ' partijstart & "" turns DBNull into "", so a missing start time also
                         ' falls back to 09:00.
                         If starttime = "" Then starttime = "09:00" 'as a fallback
-                        partij.schedule.scheduledStart = maakProtocoldatumtijd(strongsd, starttime)
-                        partij.schedule.estimatedStart = maakProtocoldatumtijd(strongsd, starttime)
-                        partij.schedule.actualStart = maakProtocoldatumtijd(strongsd, starttime)
+                        partij.schedule.scheduledStart = maakProtocoldatumtijd(begindatum, starttime)
+                        partij.schedule.estimatedStart = maakProtocoldatumtijd(begindatum, starttime)
+                        partij.schedule.actualStart = maakProtocoldatumtijd(begindatum, starttime)
 
                         partij.result.status = Nothing
                         partij.result.decision = Nothing
@@ -440,7 +440,7 @@ Module modWTProtocol
                     ' Only "]" closes the data array here. The "included" array and the closing
                     ' "}" of the document follow below.
                     datahold = datahold & dataheaderend
-                    pongs.Close()
+                    rs.Close()
                     ' includes always has entries here because of the defaults added above, so
                     ' "included" is always written.
                     If Not includes.Count = 0 Then
