@@ -81,13 +81,13 @@ Module modWTProtocol
 
                 ' Filters must not be Nothing. Otherwise the Count test above throws and the catch
                 ' returns an empty string.
-                For Each strSubstitul In Filters
+                For Each afilter In Filters
                     Dim filterparams() As String
 
                     ' Lowercases, then removes brackets, the encoded forms %5b and %5d, and the word
                     ' "filter", then splits on "=". So "filter[mat]=3" becomes {"mat", "3"}. An
                     ' entry without "=" makes filterparams(1) throw.
-                    filterparams = Split(Replace(Replace(Replace(Replace(Replace(LCase(strSubstitul), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
+                    filterparams = Split(Replace(Replace(Replace(Replace(Replace(LCase(afilter), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
                     ' CLng throws on a non-numeric mat value, and the catch below handles it. The
                     ' number goes into the SQL unquoted.
                     If filterparams(0) = "mat" Then filtersql = filtersql & " and speelveld =" & CLng(filterparams(1))
@@ -140,8 +140,8 @@ Module modWTProtocol
             Else
                 ' Sort keys are applied in the order given, and unknown keys are ignored. sorting
                 ' must not be Nothing.
-                For Each strSubstitut In sorting
-                    If strSubstitut = "mat" Then
+                For Each asort In sorting
+                    If asort = "mat" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -149,7 +149,7 @@ Module modWTProtocol
                         End If
                         sortersql = sortersql & " speelveld asc,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc"
                     End If
-                    If strSubstitut = "-mat" Then
+                    If asort = "-mat" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -159,7 +159,7 @@ Module modWTProtocol
                     End If
                     ' "estimated" sorts by the speeltijd key in descending order, without
                     ' partijstart.
-                    If strSubstitut = "estimated" Then
+                    If asort = "estimated" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -167,7 +167,7 @@ Module modWTProtocol
                         End If
                         sortersql = sortersql & " (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) desc"
                     End If
-                    If strSubstitut = "scheduled" Then
+                    If asort = "scheduled" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -810,11 +810,11 @@ Module modWTProtocol
 
         ' Also outside the Try, so Filters must not be Nothing.
         If Not Filters.Count = 0 Then
-            For Each strSubstitul In Filters
+            For Each afilter In Filters
                 Dim filterparams() As String
                 ' Unlike the match filters, this is not lowercased. The key must be "role", and
                 ' the value must be exactly "ATHLETE" or "COACH" to pick a branch.
-                filterparams = Split(Replace(Replace(Replace(strSubstitul, "]", ""), "[", ""), "filter", ""), "=")
+                filterparams = Split(Replace(Replace(Replace(afilter, "]", ""), "[", ""), "filter", ""), "=")
                 If filterparams(0) = "role" Then
                     storedtype = filterparams(1)
                 End If
