@@ -11,10 +11,10 @@ Module modWTProtocol
         Dim speeldatumlijst As New List(Of DateTime)
         Dim results As OleDb.OleDbDataReader
         Dim partijinfo As String = ""
-        Dim competitor As String = ""
+        Dim partijcodestring As String = ""
         Dim competitor1 As String = ""
         Dim competitor2 As String = ""
-        Dim round As String = ""
+        Dim matchconfigrel As String = ""
         Dim relations As String = ""
         Dim addrelationseparator As String = ","
         Dim eventguid As String = ""
@@ -32,11 +32,11 @@ Module modWTProtocol
 
         Try
             ' A purely numeric Addinfo is taken as a match number. Any error here is swallowed and
-            ' leaves competitor empty.
+            ' leaves partijcodestring empty.
             If IsNumeric(Addinfo) Then
                 partijinfo = Addinfo
                 dagnummer = ""
-                competitor = maak_partijcode(partijinfo)
+                partijcodestring = maak_partijcode(partijinfo)
             End If
         Catch ex As Exception
         End Try
@@ -48,7 +48,7 @@ Module modWTProtocol
             ' dagnummer "3" and partijinfo "B07". Days of 10 and up do not fit this layout.
             dagnummer = Mid(Addinfo, 4, 1)
             partijinfo = Mid(Addinfo, 6)
-            competitor = maak_partijcode(partijinfo)
+            partijcodestring = maak_partijcode(partijinfo)
         End If
 
         'begindatumspeelronde bepalen
@@ -223,9 +223,9 @@ Module modWTProtocol
                 sql = sql & "where categorie='" & categoriegroep & "' and speeldatum=#" & ConvertDate(WS_Main_public.cmbDatum.Text) & "#"
             End If
 
-            ' competitor holds the maak_partijcode result and is compared with speeltijd, so it
-            ' selects matches by speeltijd.
-            If Not competitor = "" Then sql = sql & " And tx.speeltijd='" & Replace(competitor, "'", "''") & "'"
+            ' partijcodestring holds the maak_partijcode result and is compared with speeltijd,
+            ' so it selects matches by speeltijd.
+            If Not partijcodestring = "" Then sql = sql & " And tx.speeltijd='" & Replace(partijcodestring, "'", "''") & "'"
             'begin variatie op realtime informatie
             '2024/07/21 - Filtersql toegevoegd
 
@@ -339,7 +339,7 @@ Module modWTProtocol
                         competitor1 = ""
                         competitor2 = ""
                         eventguid = ""
-                        round = ""
+                        matchconfigrel = ""
                         ' A competitor id is the GAL when it has four or more characters,
                         ' otherwise "TP_" plus the start number. The same rule is repeated for the
                         ' includes and in WTProtocol_Competitors and WTProtocol_Participants. All
@@ -361,7 +361,7 @@ Module modWTProtocol
 
                         ' The match-configuration id picks its GUID column by round name: "F"
                         ' final, "HF" semifinal, anything else the general one.
-                        round = matchconfigurationID
+                        matchconfigrel = matchconfigurationID
                         Dim poulestr As String = results.Item("rondenaam").ToString
                         Dim roundguid As String = ""
                         If poulestr = "F" Then
@@ -376,10 +376,10 @@ Module modWTProtocol
                         End If
 
 
-                        round = Replace(round, "|MATCHCONFIGID|", roundguid) 'strip matchconfigid
+                        matchconfigrel = Replace(matchconfigrel, "|MATCHCONFIGID|", roundguid) 'strip matchconfigid
                         refereeassignmentID = Replace(refereeassignmentID, "|ASSIGNMENTID|", Partijcode(results.Item("speeltijd").ToString))
 
-                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not round = "" Or Not refereeassignmentID = "" Then
+                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not matchconfigrel = "" Or Not refereeassignmentID = "" Then
                             relations = Replace(relations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                         Else
                             relations = datahold 'zet default terug indien relations vervolled moeten worden
@@ -410,22 +410,22 @@ Module modWTProtocol
                             relations = Replace(relations, "|REL3|", "")
                         End If
 
-                        If Not round = "" Then
-                            'add round, matchconfigurationID
+                        If Not matchconfigrel = "" Then
+                            'add matchconfigurationID
                             addrelationseparator = IIf(Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "", ",", "")
-                            relations = Replace(relations, "|REL4|", addrelationseparator & round)
+                            relations = Replace(relations, "|REL4|", addrelationseparator & matchconfigrel)
                         Else
                             relations = Replace(relations, "|REL4|", "")
                         End If
                         If Not refereeassignmentID = "" Then
                             'add refereeassignmentID
-                            addrelationseparator = IIf(Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not round = "", ",", "")
+                            addrelationseparator = IIf(Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not matchconfigrel = "", ",", "")
                             relations = Replace(relations, "|REL5|", addrelationseparator & refereeassignmentID)
                         Else
                             relations = Replace(relations, "|REL5|", "")
                         End If
 
-                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not round = "" Or Not refereeassignmentID = "" Then
+                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not matchconfigrel = "" Or Not refereeassignmentID = "" Then
                             relations = Replace(relations, "|RELCLOSE|", "}")
                             datahold = datahold & relations
                         Else
