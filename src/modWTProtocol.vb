@@ -257,7 +257,7 @@ Module modWTProtocol
                             "id" & quote & ":" & quote & Partijcode(results.Item("speeltijd").ToString) & quote & "," & quote & "attributes" & quote & ":{|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||REL4||REL5||RELCLOSE|}"
                         Dim cmppl1 As String = quote & "homeCompetitor" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote & "id" & quote & ":" & quote & "|COMP1|" & quote & "}}"
                         Dim cmppl2 As String = quote & "awayCompetitor" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote & "id" & quote & ":" & quote & "|COMP2|" & quote & "}}"
-                        Dim evntiptcde As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
+                        Dim eventtemplate As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
                         Dim ssnguid As String = quote & "session" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "sessions" & quote & "," & quote & "id" & quote & ":" & quote & GUID_sessions & quote & "}}"
                         Dim matchconfigurationID As String = quote & "matchConfiguration" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "match-configurations" & quote & "," & quote & "id" & quote & ":" & quote & "|MATCHCONFIGID|" & quote & "}}"
                         Dim refereeassignmentID As String = quote & "refereeAssignment" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "match-referee-assignments" & quote & "," & quote & "id" & quote & ":" & quote & "|ASSIGNMENTID|" & quote & "}}"
@@ -318,19 +318,19 @@ Module modWTProtocol
                         End If
 
 
-                        Dim dtastringup As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.match = partij}, Formatting.Indented)
+                        Dim attributesjson As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.match = partij}, Formatting.Indented)
                         ' Strips the anonymous wrapper by exact text. This only works while
                         ' Formatting.Indented writes two-space indents and CRLF line breaks; with
                         ' any other layout the prefix stays in and the attributes are no longer
                         ' valid JSON.
-                        dtastringup = Replace(dtastringup, "{" & vbNewLine & "  ""match"": {" & vbNewLine & "    ", "")
+                        attributesjson = Replace(attributesjson, "{" & vbNewLine & "  ""match"": {" & vbNewLine & "    ", "")
                         ' Only the wrapper's final "}" is dropped. The inner object's closing
                         ' brace stays and closes "attributes", whose opening brace is in the
                         ' jsoncodedata template.
-                        dtastringup = Left(dtastringup, dtastringup.Length - 1)
+                        attributesjson = Left(attributesjson, attributesjson.Length - 1)
 
 
-                        relations = relations & Replace(jsoncodedata, "|JSONDATA|", dtastringup)
+                        relations = relations & Replace(jsoncodedata, "|JSONDATA|", attributesjson)
 
 
                         'relationships samenstellen, eerste event of poule_nr ?
@@ -356,7 +356,7 @@ Module modWTProtocol
                             competitor2 = Replace(cmppl2, "|COMP2|", "TP_" & results.Item("startnummer2").ToString) 'strip player_start_nummer
                         End If
 
-                        eventguid = Replace(evntiptcde, "|EVENTID|", results.Item("GUID_poule"))
+                        eventguid = Replace(eventtemplate, "|EVENTID|", results.Item("GUID_poule"))
 
 
                         ' The match-configuration id picks its GUID column by round name: "F"
@@ -620,7 +620,7 @@ Module modWTProtocol
 
                 Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote &
                     "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||RELCLOSE|}"
-                Dim evntiptcde As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
+                Dim eventtemplate As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
                 Dim sessionguid As String = ""
                 Dim participantguid As String = quote & "participant" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
                 Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
@@ -686,7 +686,7 @@ Module modWTProtocol
                 orgrel = Replace(orgguid, "|ORGNAME|", Organisator)
                 orgrel = Replace(orgrel, "|ORGCOUNTRY|", results.Item("afk").ToString)
                 orgrel = Replace(orgrel, "|ID|", GUID_Toernooi)
-                event1 = Replace(evntiptcde, "|EVENTID|", results.Item("GUID_poule")) 'strip player_start_nummer
+                event1 = Replace(eventtemplate, "|EVENTID|", results.Item("GUID_poule")) 'strip player_start_nummer
                 participant = Replace(participantguid, "|ID|", IIf(results.Item("GAL").ToString.Length >= 4, results.Item("GAL").ToString, "TP_" & results.Item("startnummer").ToString)) 'strip player_start_nummer
 
                 ' With noRelations, the placeholders are emptied and the three strings cleared, so
