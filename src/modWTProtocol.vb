@@ -578,7 +578,7 @@ Module modWTProtocol
         Dim dataheaderend As String = ""
         Dim quote = """"
 
-        Dim nodatheader As String = ""
+        Dim datahold As String = ""
         Dim firstrecord As Boolean = True
 
         WTProtocol_Competitors = ""
@@ -590,7 +590,7 @@ Module modWTProtocol
 
         ' With nodataheader, the output is bare resources joined by commas, for use inside another
         ' document's "included".
-        If nodataheader = False Then nodatheader = dataheadernoresult
+        If nodataheader = False Then datahold = dataheadernoresult
         Try
 
 
@@ -612,7 +612,7 @@ Module modWTProtocol
                 Exit Function
             End If
             Do Until results.Read = False
-                If firstrecord = False Then nodatheader = nodatheader & ","
+                If firstrecord = False Then datahold = datahold & ","
                 Dim cmppl As String = ""
                 Dim p1relations As String = ""
                 Dim teammembers As String = ""
@@ -732,21 +732,21 @@ Module modWTProtocol
                 ' resource.
                 If Not orgrel = "" Or Not event1 = "" Or Not participant = "" Then
                     cmppl = Replace(cmppl, "|RELCLOSE|", "}")
-                    nodatheader = nodatheader & cmppl
+                    datahold = datahold & cmppl
                 Else
                     cmppl = Replace(cmppl, "|RELCLOSE|", "")
-                    nodatheader = nodatheader & cmppl
+                    datahold = datahold & cmppl
                 End If
                 firstrecord = False
                 If resultsteam IsNot Nothing Then resultsteam.Close()
             Loop
             results.Close()
-            If nodataheader = False Then nodatheader = nodatheader & dataheaderend
+            If nodataheader = False Then datahold = datahold & dataheaderend
 
             ' ",," is collapsed across the whole string, values included.
-            WTProtocol_Competitors = Replace(nodatheader, ",,", ",")
+            WTProtocol_Competitors = Replace(datahold, ",,", ",")
         Catch EX As Exception
-            nodatheader = nodatheader & "ERROR in Competitor: " & EX.Message
+            datahold = datahold & "ERROR in Competitor: " & EX.Message
             ' Any error returns an empty string.
             WTProtocol_Competitors = ""
             Exit Function
@@ -832,7 +832,7 @@ Module modWTProtocol
                 End If
                 results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
                 ' One object is reused for every row, with each field set again per row.
-                Dim participantjason As New JSON_Participant
+                Dim participantjson As New JSON_Participant
                 Do Until results.Read = False
                     If Not firstrecord Then datahold = datahold & ","
 
@@ -842,33 +842,33 @@ Module modWTProtocol
 
                     participant = ""
 
-                    participantjason.licenseNumber = results.Item("GAL")
-                    participantjason.givenName = results.Item("roepnaam")
-                    participantjason.familyName = results.Item("lastname")
-                    participantjason.passportGivenName = results.Item("roepnaam")
-                    participantjason.passportFamilyName = results.Item("lastname")
-                    participantjason.preferredGivenName = results.Item("roepnaam")
-                    participantjason.preferredFamilyName = results.Item("lastname")
-                    participantjason.printName = results.Item("lastname")
-                    participantjason.printInitialName = results.Item("roepnaam")
-                    participantjason.tvName = results.Item("naam_in_toernooi")
-                    participantjason.tvInitialName = Left(UCase(Left(results.Item("roepnaam"), 1)) & "." & Space(1) & results.Item("Lastname"), 12)
-                    participantjason.scoreboardName = results.Item("lastname") & Space(1) & UCase(Left(results.Item("roepnaam"), 1)) & "."
+                    participantjson.licenseNumber = results.Item("GAL")
+                    participantjson.givenName = results.Item("roepnaam")
+                    participantjson.familyName = results.Item("lastname")
+                    participantjson.passportGivenName = results.Item("roepnaam")
+                    participantjson.passportFamilyName = results.Item("lastname")
+                    participantjson.preferredGivenName = results.Item("roepnaam")
+                    participantjson.preferredFamilyName = results.Item("lastname")
+                    participantjson.printName = results.Item("lastname")
+                    participantjson.printInitialName = results.Item("roepnaam")
+                    participantjson.tvName = results.Item("naam_in_toernooi")
+                    participantjson.tvInitialName = Left(UCase(Left(results.Item("roepnaam"), 1)) & "." & Space(1) & results.Item("Lastname"), 12)
+                    participantjson.scoreboardName = results.Item("lastname") & Space(1) & UCase(Left(results.Item("roepnaam"), 1)) & "."
 
                     ' geslacht 0 is male and every other value female. WTProtocol_Events uses the
                     ' same rule.
-                    participantjason.gender = IIf(results.Item("geslacht") = 0, "MALE", "FEMALE")
+                    participantjson.gender = IIf(results.Item("geslacht") = 0, "MALE", "FEMALE")
                     If Not IsDBNull(results.Item("geboortedatum")) Then
-                        participantjason.birthDate = Format(results.Item("geboortedatum"), "yyyy-MM-dd")
+                        participantjson.birthDate = Format(results.Item("geboortedatum"), "yyyy-MM-dd")
                     Else
-                        participantjason.birthDate = "1900-01-01"
+                        participantjson.birthDate = "1900-01-01"
                     End If
-                    participantjason.mainRole = "ATHLETE"
-                    participantjason.country = results.Item("afkorting")
+                    participantjson.mainRole = "ATHLETE"
+                    participantjson.country = results.Item("afkorting")
 
                     ' The "participant" wrapper is kept here, so attributes holds one member named
                     ' "participant".
-                    participant = Replace(jsoncodedata, "|JSONDATA|", Newtonsoft.Json.JsonConvert.SerializeObject(New With {.participant = participantjason}, Formatting.Indented))
+                    participant = Replace(jsoncodedata, "|JSONDATA|", Newtonsoft.Json.JsonConvert.SerializeObject(New With {.participant = participantjson}, Formatting.Indented))
 
                     participant = Replace(participant, "|ID|", IIf(results.Item("GAL").ToString.Length >= 4, results.Item("GAL").ToString, "TP_" & results.Item("startnummer").ToString)) 'strip player_start_nummer
 
