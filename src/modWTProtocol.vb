@@ -1011,9 +1011,9 @@ Module modWTProtocol
         Dim results As OleDb.OleDbDataReader
         Dim orgrel As String = ""
         Dim compjson As String = ""
-        Dim videospoules As String = ""
+        Dim resource As String = ""
         Dim participant As String = ""
-        Dim videosdref As String = ""
+        Dim medalrel As String = ""
 
         Dim event1 As String = ""
         Dim event1rel As String = ""
@@ -1062,7 +1062,7 @@ Module modWTProtocol
 
                 ' A row without a poule has no geslacht and is skipped, so it gets no comma.
                 If firstrecord = False And Not IsDBNull(results.Item("geslacht")) Then event1 = event1 & ","
-                videospoules = ""
+                resource = ""
                 event1rel = ""
                 'videoref naar wijst naar de medailles - medalWinners
 
@@ -1143,34 +1143,34 @@ Module modWTProtocol
                     Dim substr As String = "\{.*?\:(.*})\}"
                     tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value
 
-                    videospoules = Replace(eventdata, "|JSONDATA|", tmpstr)
-                    videospoules = Replace(videospoules, "|ID|", results.Item("GUID_Poule")) 'strip player_start_nummer
+                    resource = Replace(eventdata, "|JSONDATA|", tmpstr)
+                    resource = Replace(resource, "|ID|", results.Item("GUID_Poule")) 'strip player_start_nummer
 
                     If noRelations = False Then
 
 
-                        videosdref = MedalGuid
-                        videosdref = Replace(videosdref, "|DATA|", MedalData) 'strip player_start_nummer
+                        medalrel = MedalGuid
+                        medalrel = Replace(medalrel, "|DATA|", MedalData) 'strip player_start_nummer
                         ' The medal reference id is the event name, e.g. "Men -58kg".
-                        videosdref = Replace(videosdref, "|ID|", event2.name) 'strip player_start_nummer
+                        medalrel = Replace(medalrel, "|ID|", event2.name) 'strip player_start_nummer
 
 
                         'verwijzingen
                         participant = "" ' nog in te vullen, voorlopig niet van belang
-                        If Not videosdref = "" Or Not participant = "" Then
+                        If Not medalrel = "" Or Not participant = "" Then
                             event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
-                            If Not videosdref = "" Then
-                                event1rel = Replace(event1rel, "|REL1|", videosdref)
+                            If Not medalrel = "" Then
+                                event1rel = Replace(event1rel, "|REL1|", medalrel)
                             Else
                                 event1rel = Replace(event1rel, "|REL1|", "")
                             End If
                             If Not participant = "" Then
-                                addrelationseparator = IIf(Not videosdref = "", ",", "")
+                                addrelationseparator = IIf(Not medalrel = "", ",", "")
                                 event1rel = Replace(event1rel, "|REL2|", addrelationseparator & participant)
                             Else
                                 event1rel = Replace(event1rel, "|REL2|", "")
                             End If
-                            If Not videosdref = "" Or Not participant = "" Then
+                            If Not medalrel = "" Or Not participant = "" Then
                                 event1rel = Replace(event1rel, "|RELCLOSE|", "}")
                             End If
                         Else
@@ -1180,7 +1180,7 @@ Module modWTProtocol
                             event1rel = Replace(event1rel, "|RELCLOSE|", "")
                         End If
 
-                        event1 = event1 & videospoules
+                        event1 = event1 & resource
                         event1 = event1 & event1rel
 
                     Else
@@ -1188,7 +1188,7 @@ Module modWTProtocol
                         event1rel = Replace(event1rel, "|REL2|", "")
                         event1rel = Replace(event1rel, "|RELATIONSHIPS|", "")
                         event1rel = Replace(event1rel, "|RELCLOSE|", "")
-                        event1 = event1 & videospoules
+                        event1 = event1 & resource
                         event1 = event1 & event1rel
                     End If
 
@@ -1275,9 +1275,9 @@ Module modWTProtocol
         Dim results As OleDb.OleDbDataReader
         Dim orgrel As String = ""
         Dim compjson As String = ""
-        Dim videospoules As String = ""
+        Dim resource As String = ""
         Dim participant As String = ""
-        Dim videosdref As String = ""
+        Dim reference As String = ""
 
         Dim event1 As String = ""
         Dim event1rel As String = ""
@@ -1329,7 +1329,7 @@ Module modWTProtocol
                 If Addinfo = results.Item("GUID_lftklasserondesHF") Then poul = 2
                 If Addinfo = results.Item("GUID_lftklasserondesF") Then poul = 3
                 'A - Event Level (Individual competition)
-                videospoules = ""
+                resource = ""
                 event1rel = ""
 
                 '============================================================================================================
@@ -1534,30 +1534,30 @@ Module modWTProtocol
                 ' and the relations string below stays empty.
                 tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
 
-                videospoules = Replace(eventdata, "|JSONDATA|", tmpstr.ToString)
+                resource = Replace(eventdata, "|JSONDATA|", tmpstr.ToString)
                 If poul = 1 Then
                     ' The id is rebuilt in the same "<match code>_<guid>" form the caller used.
-                    videospoules = Replace(videospoules, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
+                    resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
                 ElseIf poul = 2 Then
-                    videospoules = Replace(videospoules, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesHF")) 'strip player_start_nummer
+                    resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesHF")) 'strip player_start_nummer
                 ElseIf poul = 3 Then
-                    videospoules = Replace(videospoules, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesF")) 'strip player_start_nummer
+                    resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesF")) 'strip player_start_nummer
                 End If
                 'verwijzingen
 
-                videosdref = "" 'voorlopig nog niet invullen
+                reference = "" 'voorlopig nog niet invullen
                 participant = "" 'voorlopig nog niet invullen
 
-                If Not videosdref = "" Or Not participant = "" Then
+                If Not reference = "" Or Not participant = "" Then
 
                     event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
-                    If Not videosdref = "" Then
-                        event1rel = Replace(event1rel, "|REL1|", videosdref)
+                    If Not reference = "" Then
+                        event1rel = Replace(event1rel, "|REL1|", reference)
                     Else
                         event1rel = Replace(event1rel, "|REL1|", "")
                     End If
                     If Not participant = "" Then
-                        addrelationseparator = IIf(Not videosdref = "", ",", "")
+                        addrelationseparator = IIf(Not reference = "", ",", "")
                         event1rel = Replace(event1rel, "|REL2|", addrelationseparator & participant)
                     Else
                         event1rel = Replace(event1rel, "|REL2|", "")
@@ -1565,7 +1565,7 @@ Module modWTProtocol
 
                     'ontbrekende verwijzingen toevoegen aan gegevens
 
-                    If Not videosdref = "" Or Not participant = "" Then
+                    If Not reference = "" Or Not participant = "" Then
                         event1rel = Replace(event1rel, "|RELCLOSE|", "}")
                     End If
                 Else
@@ -1576,7 +1576,7 @@ Module modWTProtocol
 
                 End If
 
-                event1 = event1 & videospoules
+                event1 = event1 & resource
                 event1 = event1 & event1rel
 
                 firstrecord = False
