@@ -1290,22 +1290,22 @@ Module modWTProtocol
 
         Dim firstrecord As Boolean = True
 
-        Dim poulstr As String = ""
+        Dim partijinfo As String = ""
         Dim ruscondat As String = ""
 
-        Dim poul As Integer = 0
+        Dim stage As Integer = 0
 
 
         WTProtocol_MatchConfiguration = ""
         Try
             sql = "Select lft.lftcat,lft.rondes,lft.tijd,lft.pauze,lft.blessure,lft.GDPenabled,lft.tijdGDP,lft.PTG,UsePTG_SFF,lft.rondesfinale,lft.tijdfinale,lft.rondeshalvefinale,lft.tijdhalvefinale,lft.rules,GUID_lftklasserondes,GUID_lftklasserondesHF,GUID_lftklasserondesF  from lftcatklasserondes lft left join leeftijdcategorien lc on lft.lftcat=lc.id where actief=true "
             If Not Addinfo = "" Then
-                ' Addinfo arrives as "<match code>_<guid>", e.g. "B07_G" gives poulstr "B07" and
-                ' Addinfo "G". Without an underscore loc is 0, Substring(0, -1) throws, and the
-                ' catch below handles it.
+                ' Addinfo arrives as "<match code>_<guid>", e.g. "B07_G" gives partijinfo "B07"
+                ' and Addinfo "G". Without an underscore loc is 0, Substring(0, -1) throws, and
+                ' the catch below handles it.
                 Dim loc As Integer = InStr(Addinfo, "_")
-                poulstr = Addinfo.Substring(0, loc - 1)
-                ruscondat = poulstr
+                partijinfo = Addinfo.Substring(0, loc - 1)
+                ruscondat = partijinfo
                 Addinfo = Addinfo.Substring(loc)
                 ' One GUID may stand for the general, semifinal or final configuration, so all
                 ' three columns are searched.
@@ -1323,11 +1323,11 @@ Module modWTProtocol
             Do Until results.Read = False
                 If firstrecord = False Then event1 = event1 & ","
                 ' The GUID column that matched decides the stage: 1 general, 2 semifinal, 3 final.
-                ' If one GUID sits in several columns, the later check wins. poul is not reset
+                ' If one GUID sits in several columns, the later check wins. stage is not reset
                 ' between rows.
-                If Addinfo = results.Item("GUID_lftklasserondes") Then poul = 1
-                If Addinfo = results.Item("GUID_lftklasserondesHF") Then poul = 2
-                If Addinfo = results.Item("GUID_lftklasserondesF") Then poul = 3
+                If Addinfo = results.Item("GUID_lftklasserondes") Then stage = 1
+                If Addinfo = results.Item("GUID_lftklasserondesHF") Then stage = 2
+                If Addinfo = results.Item("GUID_lftklasserondesF") Then stage = 3
                 'A - Event Level (Individual competition)
                 resource = ""
                 event1rel = ""
@@ -1364,17 +1364,17 @@ Module modWTProtocol
                 End If
 
                 ' rules 0 or empty means CONVENTIONAL; any other value means BESTOF3.
-                Dim usePTG As Integer = IIf(IsDBNull(results.Item("rules")), 0, results.Item("rules"))
+                Dim rules As Integer = IIf(IsDBNull(results.Item("rules")), 0, results.Item("rules"))
 
-                matchconfig.rules = IIf(usePTG = 0, "CONVENTIONAL", "BESTOF3")
+                matchconfig.rules = IIf(rules = 0, "CONVENTIONAL", "BESTOF3")
 
-                If poul = 1 Then
+                If stage = 1 Then
                     matchconfig.rounds = results.Item("rondes")
                     matchconfig.timing.round = maakrondetijd(results.Item("tijd"))
-                ElseIf poul = 2 Then
+                ElseIf stage = 2 Then
                     matchconfig.rounds = results.Item("rondeshalvefinale")
                     matchconfig.timing.round = maakrondetijd(results.Item("tijdhalvefinale"))
-                ElseIf poul = 3 Then
+                ElseIf stage = 3 Then
                     matchconfig.rounds = results.Item("rondesfinale")
                     matchconfig.timing.round = maakrondetijd(results.Item("tijdfinale"))
                 End If
@@ -1384,24 +1384,24 @@ Module modWTProtocol
 
                 'opzoeken max weektDaedo per weightclass en aanpassen thresholds.
                 'aanpassing zonder uitzondering Daedo gen1/2 en KP&P
-                Dim partijcodestr As String = maak_partijcode(poulstr)
+                Dim partijcodestr As String = maak_partijcode(partijinfo)
                 ' Thresholds are read from the weight class of the match whose speeltijd comes
                 ' from the match code in the id.
                 sql = "Select Daedovest,daedohead,daedobody,Daedovest2,daedohead2,daedobody2,KPPVest,KPPBody,KPPHead from ((toernooiindex TI left join poule_indeling PI on TI.dln=PI.pouledln) left join speelklasse SP on SP.speelklasseID=PI.gewichtsklasse) where speeltijd='" & Replace(partijcodestr, "'", "''") & "' " & filtersql
-                Dim DaedorecentPtg As OleDb.OleDbDataReader
+                Dim speelklassedata As OleDb.OleDbDataReader
 
-                DaedorecentPtg = New OleDb.OleDbCommand(sql, cn).ExecuteReader
+                speelklassedata = New OleDb.OleDbCommand(sql, cn).ExecuteReader
 
                 Dim mat As String
-                mat = poulstr
+                mat = partijinfo
                 ' A leading letter becomes a digit by subtracting 16 from its character code: "A"
                 ' (65) gives "1" (49), so "B07" becomes "207". Digits sort below "A" and are kept
                 ' as they are.
                 If mat.Substring(0, 1) >= "A" Then mat = Chr(Asc(mat.Substring(0, 1)) - 16) & mat.Substring(1)
 
                 ' The baan number is the code without its last two characters, or without its last
-                ' four when poulstr holds a ".". Both "207" and "207.1" give baan 2.
-                If InStr(poulstr, ".") = 0 Then
+                ' four when partijinfo holds a ".". Both "207" and "207.1" give baan 2.
+                If InStr(partijinfo, ".") = 0 Then
                     sql = "Select EBP,DaedoGEN from banen where baan=" & CLng(mat.Substring(0, mat.Length - 2))
                 Else
                     sql = "Select EBP,DaedoGEN from banen where baan=" & CLng(mat.Substring(0, mat.Length - 4))
@@ -1417,7 +1417,7 @@ Module modWTProtocol
 
                 ' Each reader is advanced once and its first row is used. A missing row makes the
                 ' Item calls throw into the catch.
-                DaedorecentPtg.Read()
+                speelklassedata.Read()
                 banendata.Read()
                 tkwdata.Read()
 
@@ -1427,33 +1427,33 @@ Module modWTProtocol
                     If banendata.Item("Daedogen") = 1 Then
                         ' Daedo GEN1 needs a body threshold. A missing head threshold falls back
                         ' to 5.
-                        If IsDBNull(DaedorecentPtg.Item("Daedobody")) Then
+                        If IsDBNull(speelklassedata.Item("Daedobody")) Then
                             MsgBox("Invalid Daedo GEN1 configuration in weightclasses. Please check and correct!", MsgBoxStyle.Critical)
                             Return ""
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedobody")) Then
-                            matchconfig.thresholds.body = DaedorecentPtg.Item("Daedobody")
+                        If Not IsDBNull(speelklassedata.Item("Daedobody")) Then
+                            matchconfig.thresholds.body = speelklassedata.Item("Daedobody")
                         Else
                             matchconfig.thresholds.body = 0
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedohead")) Then
-                            matchconfig.thresholds.head = DaedorecentPtg.Item("Daedohead")
+                        If Not IsDBNull(speelklassedata.Item("Daedohead")) Then
+                            matchconfig.thresholds.head = speelklassedata.Item("Daedohead")
                         Else
                             matchconfig.thresholds.head = 5
                         End If
                     ElseIf banendata.Item("DaedoGEN") = 2 Then
                         ' Same rule for GEN2, using the "2" columns.
-                        If IsDBNull(DaedorecentPtg.Item("Daedobody2")) Then
+                        If IsDBNull(speelklassedata.Item("Daedobody2")) Then
                             MsgBox("Invalid Daedo GEN2 configuration in weightclasses. Please check and correct!", MsgBoxStyle.Critical)
                             Return ""
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedobody2")) Then
-                            matchconfig.thresholds.body = DaedorecentPtg.Item("Daedobody2")
+                        If Not IsDBNull(speelklassedata.Item("Daedobody2")) Then
+                            matchconfig.thresholds.body = speelklassedata.Item("Daedobody2")
                         Else
                             matchconfig.thresholds.body = 0
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedohead2")) Then
-                            matchconfig.thresholds.head = DaedorecentPtg.Item("Daedohead2")
+                        If Not IsDBNull(speelklassedata.Item("Daedohead2")) Then
+                            matchconfig.thresholds.head = speelklassedata.Item("Daedohead2")
                         Else
                             matchconfig.thresholds.head = 5
                         End If
@@ -1463,17 +1463,17 @@ Module modWTProtocol
                     ' KP&P needs a body threshold, and a missing head threshold falls back to 1.
                     ' For any other EBP value or flag combination, the thresholds keep their
                     ' JSON_MatchConfiguration defaults.
-                    If IsDBNull(DaedorecentPtg.Item("KPPbody")) Then
+                    If IsDBNull(speelklassedata.Item("KPPbody")) Then
                         MsgBox("Invalid KP&P configuration in weightclasses. Please check and correct!", MsgBoxStyle.Critical)
                         Return ""
                     End If
-                    If Not IsDBNull(DaedorecentPtg.Item("KPPbody")) Then
-                        matchconfig.thresholds.body = DaedorecentPtg.Item("KPPbody")
+                    If Not IsDBNull(speelklassedata.Item("KPPbody")) Then
+                        matchconfig.thresholds.body = speelklassedata.Item("KPPbody")
                     Else
                         matchconfig.thresholds.body = 10
                     End If
-                    If Not IsDBNull(DaedorecentPtg.Item("KPPHead")) Then
-                        matchconfig.thresholds.head = DaedorecentPtg.Item("KPPHead")
+                    If Not IsDBNull(speelklassedata.Item("KPPHead")) Then
+                        matchconfig.thresholds.head = speelklassedata.Item("KPPHead")
                     Else
                         matchconfig.thresholds.head = 1
                     End If
@@ -1484,7 +1484,7 @@ Module modWTProtocol
                 matchconfig.videoReplayQuota.away = tkwdata.Item("VRQuota")
                 ' Golden point is only set from the data for conventional rules. Best of three
                 ' always gets it disabled with "00:00".
-                If usePTG = 0 Then
+                If rules = 0 Then
                     matchconfig.goldenPoint.enabled = results.Item("GDPenabled")
                     matchconfig.goldenPoint.time = maakrondetijd(results.Item("tijdGDP"))
                 Else
@@ -1497,10 +1497,10 @@ Module modWTProtocol
                     ' Outside semifinals and finals, maxDifference is PTG, or 0 when empty. For
                     ' semifinals and finals, PTG applies when UsePTG_SFF is 1 or empty; otherwise
                     ' it is 99.
-                    If poul = 1 Then
+                    If stage = 1 Then
                         Dim ptg As Integer = IIf(IsDBNull(results.Item("PTG")), 0, results.Item("PTG"))
                         matchconfig.maxDifference = ptg
-                    ElseIf poul = 2 Or poul = 3 Then
+                    ElseIf stage = 2 Or stage = 3 Then
                         If Not IsDBNull(results.Item("UsePTG_SFF")) Then
                             If results.Item("UsePTG_SFF") = 1 Then
                                 matchconfig.maxDifference = results.Item("PTG")
@@ -1514,9 +1514,9 @@ Module modWTProtocol
                 Else
                     ' Same maxDifference rules as for conventional matches.
                     Dim ptg As Integer = IIf(IsDBNull(results.Item("PTG")), 0, results.Item("PTG"))
-                    If poul = 1 Then
+                    If stage = 1 Then
                         matchconfig.maxDifference = ptg
-                    ElseIf poul = 2 Or poul = 3 Then
+                    ElseIf stage = 2 Or stage = 3 Then
                         If Not IsDBNull(results.Item("UsePTG_SFF")) Then
                             If results.Item("UsePTG_SFF") = 1 Then
                                 matchconfig.maxDifference = results.Item("PTG")
@@ -1535,12 +1535,12 @@ Module modWTProtocol
                 tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
 
                 resource = Replace(eventdata, "|JSONDATA|", tmpstr.ToString)
-                If poul = 1 Then
+                If stage = 1 Then
                     ' The id is rebuilt in the same "<match code>_<guid>" form the caller used.
                     resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
-                ElseIf poul = 2 Then
+                ElseIf stage = 2 Then
                     resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesHF")) 'strip player_start_nummer
-                ElseIf poul = 3 Then
+                ElseIf stage = 3 Then
                     resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesF")) 'strip player_start_nummer
                 End If
                 'verwijzingen
@@ -1581,7 +1581,7 @@ Module modWTProtocol
 
                 firstrecord = False
                 ' The three helper readers are opened per row and closed here.
-                DaedorecentPtg.Close()
+                speelklassedata.Close()
                 banendata.Close()
                 tkwdata.Close()
 
