@@ -1622,11 +1622,11 @@ Module modWTProtocol
                                    Optional noRelations As Boolean = False) As String
 
 
-        Dim sql As String = ""
+        Dim rel1 As String = ""
         Dim medalw As String = ""
         Dim refjson As String = ""
-        Dim contesteej As String = ""
-        Dim contestee1rel As String = ""
+        Dim resource As String = ""
+        Dim resourcerel As String = ""
         Dim addrelationseparator As String = ","
         Dim sorter As String = ""
         Dim filtersql As String = ""
@@ -1647,8 +1647,8 @@ Module modWTProtocol
             For x As Integer = 1 To 4
 
                 If firstrecord = False Then medalw = medalw & ","
-                contesteej = ""
-                contestee1rel = ""
+                resource = ""
+                resourcerel = ""
 
                 'verplichte attributes
                 Dim eventmatchdata As String = "{" & quote & "type" & quote & ":" & quote & "medalWinners" & quote & "," & quote &
@@ -1679,48 +1679,48 @@ Module modWTProtocol
                 ' The extra "}" closes the medal winner resource, as the relations string below
                 ' stays empty.
                 tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
-                contesteej = Replace(eventmatchdata, "|JSONDATA|", tmpstr)
+                resource = Replace(eventmatchdata, "|JSONDATA|", tmpstr)
                 ' Ids are Addinfo plus the medal type, e.g. "Men -58kg_GOLD".
-                contesteej = Replace(contesteej, "|ID|", Addinfo & "_" & medalw1.medalType) 'strip player_start_nummer
+                resource = Replace(resource, "|ID|", Addinfo & "_" & medalw1.medalType) 'strip player_start_nummer
 
                 If noRelations = False Then
-                    sql = ""
-                    Dim sql2 As String = ""
+                    rel1 = ""
+                    Dim rel2 As String = ""
 
-                    If Not sql = "" Or Not sql2 = "" Then
+                    If Not rel1 = "" Or Not rel2 = "" Then
                         'need at least 1
-                        contestee1rel = Replace(eventinmatchrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
-                        If Not sql = "" Then
-                            contestee1rel = Replace(contestee1rel, "|REL1|", sql)
+                        resourcerel = Replace(eventinmatchrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
+                        If Not rel1 = "" Then
+                            resourcerel = Replace(resourcerel, "|REL1|", rel1)
                         Else
-                            contestee1rel = Replace(contestee1rel, "|REL1|", "")
+                            resourcerel = Replace(resourcerel, "|REL1|", "")
                         End If
 
-                        If Not sql2 = "" Then
-                            addrelationseparator = IIf(Not sql = "", ",", "")
-                            contestee1rel = Replace(contestee1rel, "|REL2|", addrelationseparator & sql2)
+                        If Not rel2 = "" Then
+                            addrelationseparator = IIf(Not rel1 = "", ",", "")
+                            resourcerel = Replace(resourcerel, "|REL2|", addrelationseparator & rel2)
                         Else
-                            contestee1rel = Replace(contestee1rel, "|REL2|", "")
+                            resourcerel = Replace(resourcerel, "|REL2|", "")
                         End If
-                        If Not sql = "" Or Not sql2 = "" Then
-                            contestee1rel = Replace(contestee1rel, "|RELCLOSE|", "}")
+                        If Not rel1 = "" Or Not rel2 = "" Then
+                            resourcerel = Replace(resourcerel, "|RELCLOSE|", "}")
                         End If
                     Else
-                        contestee1rel = Replace(contestee1rel, "|REL1|", "")
-                        contestee1rel = Replace(contestee1rel, "|REL2|", "")
-                        contestee1rel = Replace(contestee1rel, "|RELATIONSHIPS|", "")
-                        contestee1rel = Replace(contestee1rel, "|RELCLOSE|", "")
+                        resourcerel = Replace(resourcerel, "|REL1|", "")
+                        resourcerel = Replace(resourcerel, "|REL2|", "")
+                        resourcerel = Replace(resourcerel, "|RELATIONSHIPS|", "")
+                        resourcerel = Replace(resourcerel, "|RELCLOSE|", "")
 
                     End If
                 Else
-                    contestee1rel = Replace(contestee1rel, "|REL1|", "")
-                    contestee1rel = Replace(contestee1rel, "|REL2|", "")
-                    contestee1rel = Replace(contestee1rel, "|RELATIONSHIPS|", "")
-                    contestee1rel = Replace(contestee1rel, "|RELCLOSE|", "")
+                    resourcerel = Replace(resourcerel, "|REL1|", "")
+                    resourcerel = Replace(resourcerel, "|REL2|", "")
+                    resourcerel = Replace(resourcerel, "|RELATIONSHIPS|", "")
+                    resourcerel = Replace(resourcerel, "|RELCLOSE|", "")
 
                 End If
-                medalw = medalw & contesteej
-                medalw = medalw & contestee1rel
+                medalw = medalw & resource
+                medalw = medalw & resourcerel
 
                 firstrecord = False
             Next
