@@ -788,7 +788,7 @@ Module modWTProtocol
             If InStr(Addinfo, "-") > 0 Then
                 sql = "select * from toernooideelnemers where GAL='" & Replace(Addinfo, "'", "''") & "'"  'ofwel gal ofwel startnummer
             Else
-                sql = "select * from toernooideelnemers where startnummer=" & CLng(Addinfo.Substring(3)) & ""  'ofwel gal ofwel startnummer
+                sql = "select * from toernooideelnemers where startnummer=" & CLng(Addinfo.Substring(3))  'ofwel gal ofwel startnummer
             End If
             results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
             If results.HasRows Then
@@ -1534,7 +1534,7 @@ Module modWTProtocol
                 ' and the relations string below stays empty.
                 tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
 
-                resource = Replace(eventdata, "|JSONDATA|", tmpstr.ToString)
+                resource = Replace(eventdata, "|JSONDATA|", tmpstr)
                 If stage = 1 Then
                     ' The id is rebuilt in the same "<match code>_<guid>" form the caller used.
                     resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
