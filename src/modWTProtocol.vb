@@ -445,8 +445,7 @@ Module modWTProtocol
                     ' "included" is always written.
                     If Not includes.Count = 0 Then
 
-                        Dim includedtmp As String = "," & quote & "included" & quote & ":["
-                        datahold = datahold & includedtmp
+                        datahold = datahold & "," & quote & "included" & quote & ":["
                         ' The comma before an include item depends on retrieved, the number of
                         ' items already written for the row, whichever includes are asked for.
 
@@ -527,8 +526,7 @@ Module modWTProtocol
                         Catch ex As Exception
 
                         End Try
-                        Dim includedclose As String = "]"
-                        datahold = datahold & includedclose
+                        datahold = datahold & "]"
                     End If
 
                     Try
@@ -669,8 +667,7 @@ Module modWTProtocol
                 ' The pattern skips up to the first ":" and keeps everything up to the last "}"
                 ' before the final one, so {"competitor":{"a":1}} becomes {"a":1}. "." does not
                 ' match a line break, so this only works on Formatting.None output.
-                Dim substr As String = "\{.*?\:(.*})\}"
-                datasetstr = Text.RegularExpressions.Regex.Match(datasetstr, substr).Groups(1).Value
+                datasetstr = Text.RegularExpressions.Regex.Match(datasetstr, "\{.*?\:(.*})\}").Groups(1).Value
 
                 cmppl = Replace(jsoncodedata, "|JSONDATA|", datasetstr)
                 ' Same id rule as in WTProtocol_Matches.
@@ -1140,8 +1137,7 @@ Module modWTProtocol
                     Dim tmpstr As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.[event] = event2}, Formatting.None)
                     ' Same wrapper-stripping pattern as in WTProtocol_Competitors, so it needs
                     ' Formatting.None.
-                    Dim substr As String = "\{.*?\:(.*})\}"
-                    tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value
+                    tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, "\{.*?\:(.*})\}").Groups(1).Value
 
                     resource = Replace(eventdata, "|JSONDATA|", tmpstr)
                     resource = Replace(resource, "|ID|", results.Item("GUID_Poule")) 'strip player_start_nummer
@@ -1208,9 +1204,8 @@ Module modWTProtocol
                 If Not includes.Count = 0 Then
 
                     ' The data array is closed before "included". dataheaderend at the end closes
-                    ' "included" and the document, so includedclose stays empty.
-                    Dim includedtmp As String = "]," & quote & "included" & quote & ":["
-                    event1 = event1 & includedtmp
+                    ' "included" and the document.
+                    event1 = event1 & "]," & quote & "included" & quote & ":["
                     Dim fllcnt As Integer = 0
 
                     Dim teller As Integer = 0
@@ -1249,8 +1244,6 @@ Module modWTProtocol
                         fllcnt = fllcnt + retrieved
                     Loop
                     results.Close()
-                    Dim includedclose As String = ""
-                    event1 = event1 & includedclose
 
                 End If
 
@@ -1291,7 +1284,6 @@ Module modWTProtocol
         Dim firstrecord As Boolean = True
 
         Dim partijinfo As String = ""
-        Dim ruscondat As String = ""
 
         Dim stage As Integer = 0
 
@@ -1305,7 +1297,6 @@ Module modWTProtocol
                 ' the catch below handles it.
                 Dim loc As Integer = InStr(Addinfo, "_")
                 partijinfo = Addinfo.Substring(0, loc - 1)
-                ruscondat = partijinfo
                 Addinfo = Addinfo.Substring(loc)
                 ' One GUID may stand for the general, semifinal or final configuration, so all
                 ' three columns are searched.
@@ -1529,19 +1520,18 @@ Module modWTProtocol
                     End If
                 End If
                 Dim tmpstr As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.matchConfiguration = matchconfig}, Formatting.None)
-                Dim substr As String = "\{.*?\:(.*})\}"
                 ' The extra "}" closes the match-configuration resource. eventdata leaves it open,
                 ' and the relations string below stays empty.
-                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
+                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, "\{.*?\:(.*})\}").Groups(1).Value & "}"
 
                 resource = Replace(eventdata, "|JSONDATA|", tmpstr)
                 If stage = 1 Then
                     ' The id is rebuilt in the same "<match code>_<guid>" form the caller used.
-                    resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
+                    resource = Replace(resource, "|ID|", partijinfo & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
                 ElseIf stage = 2 Then
-                    resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesHF")) 'strip player_start_nummer
+                    resource = Replace(resource, "|ID|", partijinfo & "_" & results.Item("GUID_lftklasserondesHF")) 'strip player_start_nummer
                 ElseIf stage = 3 Then
-                    resource = Replace(resource, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesF")) 'strip player_start_nummer
+                    resource = Replace(resource, "|ID|", partijinfo & "_" & results.Item("GUID_lftklasserondesF")) 'strip player_start_nummer
                 End If
                 'verwijzingen
 
@@ -1675,10 +1665,9 @@ Module modWTProtocol
                 End If
 
                 Dim tmpstr As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.medalWinner = medalw1}, Formatting.None)
-                Dim substr As String = "\{.*?\:(.*})\}"
                 ' The extra "}" closes the medal winner resource, as the relations string below
                 ' stays empty.
-                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
+                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, "\{.*?\:(.*})\}").Groups(1).Value & "}"
                 resource = Replace(eventmatchdata, "|JSONDATA|", tmpstr)
                 ' Ids are Addinfo plus the medal type, e.g. "Men -58kg_GOLD".
                 resource = Replace(resource, "|ID|", Addinfo & "_" & medalw1.medalType) 'strip player_start_nummer
@@ -1742,10 +1731,9 @@ Module modWTProtocol
     Public Function maakProtocoldatumtijd(datum As DateTime, tijd As String) As String
         'nieuwe aanpak, voorbeeld: 1970-01-01-T09:00:00+02:00
         maakProtocoldatumtijd = ""
-        Dim dats As DateTime = datum
-        Dim dday As Integer = dats.Day
-        Dim dmonth As Integer = dats.Month
-        Dim dyear As Integer = dats.Year
+        Dim dday As Integer = datum.Day
+        Dim dmonth As Integer = datum.Month
+        Dim dyear As Integer = datum.Year
         ' tijd must hold hours in characters 1-2 and minutes in 4-5: "09:30" gives 9 and 30. A
         ' shorter string throws, and there is no Try here.
         Dim dhr As Integer = Left(tijd, 2)
