@@ -558,20 +558,14 @@ Module modWTProtocol
                                        Optional nodataheader As Boolean = False,
                                        Optional noRelations As Boolean = False) As String
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader = Nothing
         Dim resultsteam As OleDb.OleDbDataReader = Nothing
         Dim orgrel As String = ""
-        Dim compjson As String = ""
         Dim event1 As String = ""
         Dim participant As String = ""
 
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
-        Dim dataheader As String = ""
         Dim dataheadernoresult As String = ""
         Dim dataheaderend As String = ""
         Dim quote = """"
@@ -580,8 +574,6 @@ Module modWTProtocol
         Dim firstrecord As Boolean = True
 
         WTProtocol_Competitors = ""
-        sorter = Addinfo
-        Dim DataJSON As String
 
         dataheadernoresult = "{" & quote & "data" & quote & ":["
         dataheaderend = "]}"
@@ -612,14 +604,10 @@ Module modWTProtocol
             Do Until results.Read = False
                 If firstrecord = False Then datahold = datahold & ","
                 Dim cmppl As String = ""
-                Dim p1relations As String = ""
-                Dim teammembers As String = ""
-                Dim p1relationclose As String = ""
 
                 Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote &
                     "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||RELCLOSE|}"
                 Dim eventtemplate As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
-                Dim sessionguid As String = ""
                 Dim participantguid As String = quote & "participant" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
                 Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
 
@@ -756,19 +744,13 @@ Module modWTProtocol
                                    Optional includes As List(Of String) = Nothing,
                                    Optional nodataheader As Boolean = False)
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader
         Dim resultsorg As OleDb.OleDbDataReader
         Dim orgrel As String = ""
-        Dim compjson As String = ""
         Dim participant As String = ""
         Dim storedtype As String = ""
 
-        Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
         Dim quote = """"
         Dim dataheaderend As String = "]}"
         Dim dataheadernoresult As String = "{" & quote & "data" & quote & ":["
@@ -1003,11 +985,8 @@ Module modWTProtocol
                                       Optional noRelations As Boolean = False,
                                       Optional UseAsInclude As Boolean = False) As String
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader
-        Dim orgrel As String = ""
-        Dim compjson As String = ""
         Dim resource As String = ""
         Dim participant As String = ""
         Dim medalrel As String = ""
@@ -1015,9 +994,6 @@ Module modWTProtocol
         Dim event1 As String = ""
         Dim event1rel As String = ""
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
 
         Dim quote = """"
 
@@ -1208,7 +1184,6 @@ Module modWTProtocol
                     event1 = event1 & "]," & quote & "included" & quote & ":["
                     Dim fllcnt As Integer = 0
 
-                    Dim teller As Integer = 0
                     ' The same query runs again, so the includes follow the event order.
                     results = New OleDb.OleDbCommand(sql, cn).ExecuteReader
                     Do Until results.Read = False
@@ -1263,11 +1238,8 @@ Module modWTProtocol
                                Optional nodataheader As Boolean = False,
                                Optional norelations As Boolean = False) As String
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader
-        Dim orgrel As String = ""
-        Dim compjson As String = ""
         Dim resource As String = ""
         Dim participant As String = ""
         Dim reference As String = ""
@@ -1275,9 +1247,7 @@ Module modWTProtocol
         Dim event1 As String = ""
         Dim event1rel As String = ""
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
         Dim filtersql As String = ""
-        Dim sortersql As String = ""
 
         Dim quote = """"
 
@@ -1614,13 +1584,9 @@ Module modWTProtocol
 
         Dim rel1 As String = ""
         Dim medalw As String = ""
-        Dim refjson As String = ""
         Dim resource As String = ""
         Dim resourcerel As String = ""
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
         Dim quote = """"
 
         Dim firstrecord As Boolean = True
