@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class JSON_DaedoMatchConfig
 
-    Public Class Category1
+    Public Class Athlete
         Public Property name As String
         Public Property wtfID As String
         Public Property flagAbbreviation As String
@@ -43,8 +43,8 @@ Public Class JSON_DaedoMatchConfig
     ''' <summary>
     ''' The athlete is sent as an array of entries, not as a single object.
     ''' </summary>
-    Public Property blueAthlete As Category1()
-    Public Property redAthlete As Category1()
+    Public Property blueAthlete As Athlete()
+    Public Property redAthlete As Athlete()
     Public Property roundsConfig1 As RoundsConfig
     Public Property differencialScore As String
     Public Property maxAllowedGamJeoms As String
