@@ -6,37 +6,37 @@ Module modWTProtocol
                                        Optional includes As List(Of String) = Nothing,
                                        Optional sorting As List(Of String) = Nothing)
         Dim sql As String = ""
-        Dim ping As String = ""
-        Dim pongs As OleDb.OleDbDataReader
-        Dim pongsets As New List(Of DateTime)
+        Dim dagnummer As String = ""
+        Dim rs As OleDb.OleDbDataReader
+        Dim speeldatumlijst As New List(Of DateTime)
         Dim results As OleDb.OleDbDataReader
         Dim partijinfo As String = ""
-        Dim competitor As String = ""
+        Dim partijcodestring As String = ""
         Dim competitor1 As String = ""
         Dim competitor2 As String = ""
-        Dim round As String = ""
+        Dim matchconfigrel As String = ""
         Dim relations As String = ""
         Dim addrelationseparator As String = ","
         Dim eventguid As String = ""
         Dim filtersql As String = ""
         Dim sortersql As String = ""
         Dim datahold As String = ""
-        ' firstvar is a single double-quote character. Every JSON quote in the hand-built
+        ' quote is a single double-quote character. Every JSON quote in the hand-built
         ' templates comes from it.
-        Dim firstvar = """"
+        Dim quote = """"
         'header van alle JSON-files
-        Dim dataheader As String = "{" & firstvar & "data" & firstvar & ":["
+        Dim dataheader As String = "{" & quote & "data" & quote & ":["
         Dim dataheaderend As String = "]"
 
         WTProtocol_Matches = ""
 
         Try
             ' A purely numeric Addinfo is taken as a match number. Any error here is swallowed and
-            ' leaves competitor empty.
+            ' leaves partijcodestring empty.
             If IsNumeric(Addinfo) Then
                 partijinfo = Addinfo
-                ping = ""
-                competitor = maak_partijcode(partijinfo)
+                dagnummer = ""
+                partijcodestring = maak_partijcode(partijinfo)
             End If
         Catch ex As Exception
         End Try
@@ -44,31 +44,31 @@ Module modWTProtocol
         '===================================================================================================================================================================================
         If InStr(Addinfo, "day", CompareMethod.Binary) <> 0 Then 'als niet getalisch, dus speelronde
             ' With "day" in Addinfo, only the single character at position 4 is read as the day
-            ' number, and the text from position 6 on is read as the match. "day3-B07" gives ping
-            ' "3" and partijinfo "B07". Days of 10 and up do not fit this layout.
-            ping = Mid(Addinfo, 4, 1)
+            ' number, and the text from position 6 on is read as the match. "day3-B07" gives
+            ' dagnummer "3" and partijinfo "B07". Days of 10 and up do not fit this layout.
+            dagnummer = Mid(Addinfo, 4, 1)
             partijinfo = Mid(Addinfo, 6)
-            competitor = maak_partijcode(partijinfo)
+            partijcodestring = maak_partijcode(partijinfo)
         End If
 
         'begindatumspeelronde bepalen
-        Dim strongsd As Date
+        Dim begindatum As Date
 
         ' Dates are read in ascending order so that day N maps to the Nth row.
         sql = "Select * from dagen order by datum asc"
-        pongs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
-        If pongs.HasRows Then
-            Do Until pongs.Read = False
-                pongsets.Add(pongs("datum"))
+        rs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
+        If rs.HasRows Then
+            Do Until rs.Read = False
+                speeldatumlijst.Add(rs("datum"))
             Loop
         End If
-        pongs.Close()
-        If ping <> "" Then
+        rs.Close()
+        If dagnummer <> "" Then
             ' Day numbers count from 1 into the dagen dates in ascending order. This runs outside
             ' any Try, so a day past the end of the list, or a non-digit, raises to the caller.
-            strongsd = pongsets(CInt(ping) - 1)
+            begindatum = speeldatumlijst(CInt(dagnummer) - 1)
         Else
-            strongsd = SpeelDatum
+            begindatum = SpeelDatum
         End If
         'einde begindatum speelronde bepalen
 
@@ -81,13 +81,13 @@ Module modWTProtocol
 
                 ' Filters must not be Nothing. Otherwise the Count test above throws and the catch
                 ' returns an empty string.
-                For Each strSubstitul In Filters
+                For Each afilter In Filters
                     Dim filterparams() As String
 
                     ' Lowercases, then removes brackets, the encoded forms %5b and %5d, and the word
                     ' "filter", then splits on "=". So "filter[mat]=3" becomes {"mat", "3"}. An
                     ' entry without "=" makes filterparams(1) throw.
-                    filterparams = Split(Replace(Replace(Replace(Replace(Replace(LCase(strSubstitul), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
+                    filterparams = Split(Replace(Replace(Replace(Replace(Replace(LCase(afilter), "]", ""), "[", ""), "%5d", ""), "%5b", ""), "filter", ""), "=")
                     ' CLng throws on a non-numeric mat value, and the catch below handles it. The
                     ' number goes into the SQL unquoted.
                     If filterparams(0) = "mat" Then filtersql = filtersql & " and speelveld =" & CLng(filterparams(1))
@@ -110,10 +110,10 @@ Module modWTProtocol
                         Dim fullkg As String = Mid(filterparams(1), InStr(filterparams(1), "-") + 1) & "Kg"
                         fullkg = Replace(fullkg, "u", "-")
                         sql = "select * from poule_indeling where instr(fullname,'" & Replace(fullkg, "'", "''") & "') >0 "
-                        pongs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
-                        pongs.Read()
-                        Dim pouleln As String = pongs.Item("pouledln")
-                        pongs.Close()
+                        rs = New OleDb.OleDbCommand(sql, cn).ExecuteReader
+                        rs.Read()
+                        Dim pouleln As String = rs.Item("pouledln")
+                        rs.Close()
                         filtersql = filtersql & " And dln='" & pouleln & "'"
                     End If
 
@@ -140,8 +140,8 @@ Module modWTProtocol
             Else
                 ' Sort keys are applied in the order given, and unknown keys are ignored. sorting
                 ' must not be Nothing.
-                For Each strSubstitut In sorting
-                    If strSubstitut = "mat" Then
+                For Each asort In sorting
+                    If asort = "mat" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -149,7 +149,7 @@ Module modWTProtocol
                         End If
                         sortersql = sortersql & " speelveld asc,(left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) asc"
                     End If
-                    If strSubstitut = "-mat" Then
+                    If asort = "-mat" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -159,7 +159,7 @@ Module modWTProtocol
                     End If
                     ' "estimated" sorts by the speeltijd key in descending order, without
                     ' partijstart.
-                    If strSubstitut = "estimated" Then
+                    If asort = "estimated" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -167,7 +167,7 @@ Module modWTProtocol
                         End If
                         sortersql = sortersql & " (left(speeltijd,2) & mid(speeltijd,4,2) & iif(mid(speeltijd,3,1)=':','0',mid(speeltijd,3,1))) desc"
                     End If
-                    If strSubstitut = "scheduled" Then
+                    If asort = "scheduled" Then
                         If sortersql = "" Then
                             sortersql = " order by "
                         Else
@@ -214,18 +214,18 @@ Module modWTProtocol
             ' lftcatklasserondes, hence the +1 on the poule_indeling side of the join.
             sql = sql & "left join lftcatklasserondes lft On (lft.klasse=pi.klasse+1 And lft.lftcat=pi.leeftijdcategorie+1)) "
 
-            If ping <> "" Then
+            If dagnummer <> "" Then
                 ' Access SQL reads # date literals as month/day/year, hence the fixed "MM/dd/yyyy"
                 ' format.
-                sql = sql & "where categorie='" & categoriegroep & "' and SpeelDatum =#" & Format(strongsd, "MM/dd/yyyy") & "#"
+                sql = sql & "where categorie='" & categoriegroep & "' and SpeelDatum =#" & Format(begindatum, "MM/dd/yyyy") & "#"
             Else
                 ' Without a day, the date chosen on the main form is used.
                 sql = sql & "where categorie='" & categoriegroep & "' and speeldatum=#" & ConvertDate(WS_Main_public.cmbDatum.Text) & "#"
             End If
 
-            ' competitor holds the maak_partijcode result and is compared with speeltijd, so it
-            ' selects matches by speeltijd.
-            If Not competitor = "" Then sql = sql & " And tx.speeltijd='" & Replace(competitor, "'", "''") & "'"
+            ' partijcodestring holds the maak_partijcode result and is compared with speeltijd,
+            ' so it selects matches by speeltijd.
+            If Not partijcodestring = "" Then sql = sql & " And tx.speeltijd='" & Replace(partijcodestring, "'", "''") & "'"
             'begin variatie op realtime informatie
             '2024/07/21 - Filtersql toegevoegd
 
@@ -253,14 +253,14 @@ Module modWTProtocol
                         ' Every |...| placeholder must be replaced before the row is appended,
                         ' otherwise the token text ends up in the JSON. The template's final "}"
                         ' closes the match resource.
-                        Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "matches" & firstvar & "," & firstvar &
-                            "id" & firstvar & ":" & firstvar & Partijcode(results.Item("speeltijd").ToString) & firstvar & "," & firstvar & "attributes" & firstvar & ":{|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||REL4||REL5||RELCLOSE|}"
-                        Dim cmppl1 As String = firstvar & "homeCompetitor" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "competitors" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|COMP1|" & firstvar & "}}"
-                        Dim cmppl2 As String = firstvar & "awayCompetitor" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "competitors" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|COMP2|" & firstvar & "}}"
-                        Dim evntiptcde As String = firstvar & "event" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "events" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|EVENTID|" & firstvar & "}}"
-                        Dim ssnguid As String = firstvar & "session" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "sessions" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & GUID_sessions & firstvar & "}}"
-                        Dim matchconfigurationID As String = firstvar & "matchConfiguration" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "match-configurations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|MATCHCONFIGID|" & firstvar & "}}"
-                        Dim refereeassignmentID As String = firstvar & "refereeAssignment" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "match-referee-assignments" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ASSIGNMENTID|" & firstvar & "}}"
+                        Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "matches" & quote & "," & quote &
+                            "id" & quote & ":" & quote & Partijcode(results.Item("speeltijd").ToString) & quote & "," & quote & "attributes" & quote & ":{|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||REL4||REL5||RELCLOSE|}"
+                        Dim cmppl1 As String = quote & "homeCompetitor" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote & "id" & quote & ":" & quote & "|COMP1|" & quote & "}}"
+                        Dim cmppl2 As String = quote & "awayCompetitor" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote & "id" & quote & ":" & quote & "|COMP2|" & quote & "}}"
+                        Dim eventtemplate As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
+                        Dim ssnguid As String = quote & "session" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "sessions" & quote & "," & quote & "id" & quote & ":" & quote & GUID_sessions & quote & "}}"
+                        Dim matchconfigurationID As String = quote & "matchConfiguration" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "match-configurations" & quote & "," & quote & "id" & quote & ":" & quote & "|MATCHCONFIGID|" & quote & "}}"
+                        Dim refereeassignmentID As String = quote & "refereeAssignment" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "match-referee-assignments" & quote & "," & quote & "id" & quote & ":" & quote & "|ASSIGNMENTID|" & quote & "}}"
 
                         ' Rows after the first start with a comma, so the resources form one JSON
                         ' array.
@@ -297,9 +297,9 @@ Module modWTProtocol
                         ' partijstart & "" turns DBNull into "", so a missing start time also
                         ' falls back to 09:00.
                         If starttime = "" Then starttime = "09:00" 'as a fallback
-                        partij.schedule.scheduledStart = maakProtocoldatumtijd(strongsd, starttime)
-                        partij.schedule.estimatedStart = maakProtocoldatumtijd(strongsd, starttime)
-                        partij.schedule.actualStart = maakProtocoldatumtijd(strongsd, starttime)
+                        partij.schedule.scheduledStart = maakProtocoldatumtijd(begindatum, starttime)
+                        partij.schedule.estimatedStart = maakProtocoldatumtijd(begindatum, starttime)
+                        partij.schedule.actualStart = maakProtocoldatumtijd(begindatum, starttime)
 
                         partij.result.status = Nothing
                         partij.result.decision = Nothing
@@ -318,19 +318,19 @@ Module modWTProtocol
                         End If
 
 
-                        Dim dtastringup As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.match = partij}, Formatting.Indented)
+                        Dim attributesjson As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.match = partij}, Formatting.Indented)
                         ' Strips the anonymous wrapper by exact text. This only works while
                         ' Formatting.Indented writes two-space indents and CRLF line breaks; with
                         ' any other layout the prefix stays in and the attributes are no longer
                         ' valid JSON.
-                        dtastringup = Replace(dtastringup, "{" & vbNewLine & "  ""match"": {" & vbNewLine & "    ", "")
+                        attributesjson = Replace(attributesjson, "{" & vbNewLine & "  ""match"": {" & vbNewLine & "    ", "")
                         ' Only the wrapper's final "}" is dropped. The inner object's closing
                         ' brace stays and closes "attributes", whose opening brace is in the
                         ' jsoncodedata template.
-                        dtastringup = Left(dtastringup, dtastringup.Length - 1)
+                        attributesjson = Left(attributesjson, attributesjson.Length - 1)
 
 
-                        relations = relations & Replace(jsoncodedata, "|JSONDATA|", dtastringup)
+                        relations = relations & Replace(jsoncodedata, "|JSONDATA|", attributesjson)
 
 
                         'relationships samenstellen, eerste event of poule_nr ?
@@ -339,7 +339,7 @@ Module modWTProtocol
                         competitor1 = ""
                         competitor2 = ""
                         eventguid = ""
-                        round = ""
+                        matchconfigrel = ""
                         ' A competitor id is the GAL when it has four or more characters,
                         ' otherwise "TP_" plus the start number. The same rule is repeated for the
                         ' includes and in WTProtocol_Competitors and WTProtocol_Participants. All
@@ -356,12 +356,12 @@ Module modWTProtocol
                             competitor2 = Replace(cmppl2, "|COMP2|", "TP_" & results.Item("startnummer2").ToString) 'strip player_start_nummer
                         End If
 
-                        eventguid = Replace(evntiptcde, "|EVENTID|", results.Item("GUID_poule"))
+                        eventguid = Replace(eventtemplate, "|EVENTID|", results.Item("GUID_poule"))
 
 
                         ' The match-configuration id picks its GUID column by round name: "F"
                         ' final, "HF" semifinal, anything else the general one.
-                        round = matchconfigurationID
+                        matchconfigrel = matchconfigurationID
                         Dim poulestr As String = results.Item("rondenaam").ToString
                         Dim roundguid As String = ""
                         If poulestr = "F" Then
@@ -376,11 +376,11 @@ Module modWTProtocol
                         End If
 
 
-                        round = Replace(round, "|MATCHCONFIGID|", roundguid) 'strip matchconfigid
+                        matchconfigrel = Replace(matchconfigrel, "|MATCHCONFIGID|", roundguid) 'strip matchconfigid
                         refereeassignmentID = Replace(refereeassignmentID, "|ASSIGNMENTID|", Partijcode(results.Item("speeltijd").ToString))
 
-                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not round = "" Or Not refereeassignmentID = "" Then
-                            relations = Replace(relations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not matchconfigrel = "" Or Not refereeassignmentID = "" Then
+                            relations = Replace(relations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                         Else
                             relations = datahold 'zet default terug indien relations vervolled moeten worden
                         End If
@@ -410,22 +410,22 @@ Module modWTProtocol
                             relations = Replace(relations, "|REL3|", "")
                         End If
 
-                        If Not round = "" Then
-                            'add round, matchconfigurationID
+                        If Not matchconfigrel = "" Then
+                            'add matchconfigurationID
                             addrelationseparator = IIf(Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "", ",", "")
-                            relations = Replace(relations, "|REL4|", addrelationseparator & round)
+                            relations = Replace(relations, "|REL4|", addrelationseparator & matchconfigrel)
                         Else
                             relations = Replace(relations, "|REL4|", "")
                         End If
                         If Not refereeassignmentID = "" Then
                             'add refereeassignmentID
-                            addrelationseparator = IIf(Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not round = "", ",", "")
+                            addrelationseparator = IIf(Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not matchconfigrel = "", ",", "")
                             relations = Replace(relations, "|REL5|", addrelationseparator & refereeassignmentID)
                         Else
                             relations = Replace(relations, "|REL5|", "")
                         End If
 
-                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not round = "" Or Not refereeassignmentID = "" Then
+                        If Not competitor1 = "" Or Not competitor2 = "" Or Not eventguid = "" Or Not matchconfigrel = "" Or Not refereeassignmentID = "" Then
                             relations = Replace(relations, "|RELCLOSE|", "}")
                             datahold = datahold & relations
                         Else
@@ -440,13 +440,12 @@ Module modWTProtocol
                     ' Only "]" closes the data array here. The "included" array and the closing
                     ' "}" of the document follow below.
                     datahold = datahold & dataheaderend
-                    pongs.Close()
+                    rs.Close()
                     ' includes always has entries here because of the defaults added above, so
                     ' "included" is always written.
                     If Not includes.Count = 0 Then
 
-                        Dim includedtmp As String = "," & firstvar & "included" & firstvar & ":["
-                        datahold = datahold & includedtmp
+                        datahold = datahold & "," & quote & "included" & quote & ":["
                         ' The comma before an include item depends on retrieved, the number of
                         ' items already written for the row, whichever includes are asked for.
 
@@ -527,8 +526,7 @@ Module modWTProtocol
                         Catch ex As Exception
 
                         End Try
-                        Dim includedclose As String = "]"
-                        datahold = datahold & includedclose
+                        datahold = datahold & "]"
                     End If
 
                     Try
@@ -560,37 +558,29 @@ Module modWTProtocol
                                        Optional nodataheader As Boolean = False,
                                        Optional noRelations As Boolean = False) As String
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader = Nothing
         Dim resultsteam As OleDb.OleDbDataReader = Nothing
         Dim orgrel As String = ""
-        Dim compjson As String = ""
         Dim event1 As String = ""
         Dim participant As String = ""
 
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
-        Dim dataheader As String = ""
         Dim dataheadernoresult As String = ""
         Dim dataheaderend As String = ""
-        Dim firstvar = """"
+        Dim quote = """"
 
-        Dim nodatheader As String = ""
+        Dim datahold As String = ""
         Dim firstrecord As Boolean = True
 
         WTProtocol_Competitors = ""
-        sorter = Addinfo
-        Dim DataJSON As String
 
-        dataheadernoresult = "{" & firstvar & "data" & firstvar & ":["
+        dataheadernoresult = "{" & quote & "data" & quote & ":["
         dataheaderend = "]}"
 
         ' With nodataheader, the output is bare resources joined by commas, for use inside another
         ' document's "included".
-        If nodataheader = False Then nodatheader = dataheadernoresult
+        If nodataheader = False Then datahold = dataheadernoresult
         Try
 
 
@@ -612,18 +602,14 @@ Module modWTProtocol
                 Exit Function
             End If
             Do Until results.Read = False
-                If firstrecord = False Then nodatheader = nodatheader & ","
+                If firstrecord = False Then datahold = datahold & ","
                 Dim cmppl As String = ""
-                Dim p1relations As String = ""
-                Dim teammembers As String = ""
-                Dim p1relationclose As String = ""
 
-                Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "competitors" & firstvar & "," & firstvar &
-                    "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||RELCLOSE|}"
-                Dim evntiptcde As String = firstvar & "event" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "events" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|EVENTID|" & firstvar & "}}"
-                Dim sessionguid As String = ""
-                Dim participantguid As String = firstvar & "participant" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
-                Dim orgguid As String = firstvar & "organization" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "organizations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
+                Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "competitors" & quote & "," & quote &
+                    "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||REL2||REL3||RELCLOSE|}"
+                Dim eventtemplate As String = quote & "event" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote & "id" & quote & ":" & quote & "|EVENTID|" & quote & "}}"
+                Dim participantguid As String = quote & "participant" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
+                Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
 
                 Dim competitor As New JSON_Competitor
                 'verplicht
@@ -669,8 +655,7 @@ Module modWTProtocol
                 ' The pattern skips up to the first ":" and keeps everything up to the last "}"
                 ' before the final one, so {"competitor":{"a":1}} becomes {"a":1}. "." does not
                 ' match a line break, so this only works on Formatting.None output.
-                Dim substr As String = "\{.*?\:(.*})\}"
-                datasetstr = Text.RegularExpressions.Regex.Match(datasetstr, substr).Groups(1).Value
+                datasetstr = Text.RegularExpressions.Regex.Match(datasetstr, "\{.*?\:(.*})\}").Groups(1).Value
 
                 cmppl = Replace(jsoncodedata, "|JSONDATA|", datasetstr)
                 ' Same id rule as in WTProtocol_Matches.
@@ -686,14 +671,14 @@ Module modWTProtocol
                 orgrel = Replace(orgguid, "|ORGNAME|", Organisator)
                 orgrel = Replace(orgrel, "|ORGCOUNTRY|", results.Item("afk").ToString)
                 orgrel = Replace(orgrel, "|ID|", GUID_Toernooi)
-                event1 = Replace(evntiptcde, "|EVENTID|", results.Item("GUID_poule")) 'strip player_start_nummer
+                event1 = Replace(eventtemplate, "|EVENTID|", results.Item("GUID_poule")) 'strip player_start_nummer
                 participant = Replace(participantguid, "|ID|", IIf(results.Item("GAL").ToString.Length >= 4, results.Item("GAL").ToString, "TP_" & results.Item("startnummer").ToString)) 'strip player_start_nummer
 
                 ' With noRelations, the placeholders are emptied and the three strings cleared, so
                 ' no "}" for relationships is added below.
                 If noRelations = False Then
                     If Not orgrel = "" Or Not event1 = "" Or Not participant = "" Then
-                        cmppl = Replace(cmppl, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        cmppl = Replace(cmppl, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                     Else
                         cmppl = Replace(cmppl, "|RELATIONSHIPS|", "")
                     End If
@@ -732,21 +717,21 @@ Module modWTProtocol
                 ' resource.
                 If Not orgrel = "" Or Not event1 = "" Or Not participant = "" Then
                     cmppl = Replace(cmppl, "|RELCLOSE|", "}")
-                    nodatheader = nodatheader & cmppl
+                    datahold = datahold & cmppl
                 Else
                     cmppl = Replace(cmppl, "|RELCLOSE|", "")
-                    nodatheader = nodatheader & cmppl
+                    datahold = datahold & cmppl
                 End If
                 firstrecord = False
                 If resultsteam IsNot Nothing Then resultsteam.Close()
             Loop
             results.Close()
-            If nodataheader = False Then nodatheader = nodatheader & dataheaderend
+            If nodataheader = False Then datahold = datahold & dataheaderend
 
             ' ",," is collapsed across the whole string, values included.
-            WTProtocol_Competitors = Replace(nodatheader, ",,", ",")
+            WTProtocol_Competitors = Replace(datahold, ",,", ",")
         Catch EX As Exception
-            nodatheader = nodatheader & "ERROR in Competitor: " & EX.Message
+            datahold = datahold & "ERROR in Competitor: " & EX.Message
             ' Any error returns an empty string.
             WTProtocol_Competitors = ""
             Exit Function
@@ -759,22 +744,16 @@ Module modWTProtocol
                                    Optional includes As List(Of String) = Nothing,
                                    Optional nodataheader As Boolean = False)
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader
         Dim resultsorg As OleDb.OleDbDataReader
         Dim orgrel As String = ""
-        Dim compjson As String = ""
         Dim participant As String = ""
         Dim storedtype As String = ""
 
-        Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
-        Dim firstvar = """"
+        Dim quote = """"
         Dim dataheaderend As String = "]}"
-        Dim dataheadernoresult As String = "{" & firstvar & "data" & firstvar & ":["
+        Dim dataheadernoresult As String = "{" & quote & "data" & quote & ":["
         Dim datahold As String = ""
         Dim firstrecord As Boolean = True
 
@@ -788,7 +767,7 @@ Module modWTProtocol
             If InStr(Addinfo, "-") > 0 Then
                 sql = "select * from toernooideelnemers where GAL='" & Replace(Addinfo, "'", "''") & "'"  'ofwel gal ofwel startnummer
             Else
-                sql = "select * from toernooideelnemers where startnummer=" & CLng(Addinfo.Substring(3)) & ""  'ofwel gal ofwel startnummer
+                sql = "select * from toernooideelnemers where startnummer=" & CLng(Addinfo.Substring(3))  'ofwel gal ofwel startnummer
             End If
             results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
             If results.HasRows Then
@@ -810,11 +789,11 @@ Module modWTProtocol
 
         ' Also outside the Try, so Filters must not be Nothing.
         If Not Filters.Count = 0 Then
-            For Each strSubstitul In Filters
+            For Each afilter In Filters
                 Dim filterparams() As String
                 ' Unlike the match filters, this is not lowercased. The key must be "role", and
                 ' the value must be exactly "ATHLETE" or "COACH" to pick a branch.
-                filterparams = Split(Replace(Replace(Replace(strSubstitul, "]", ""), "[", ""), "filter", ""), "=")
+                filterparams = Split(Replace(Replace(Replace(afilter, "]", ""), "[", ""), "filter", ""), "=")
                 If filterparams(0) = "role" Then
                     storedtype = filterparams(1)
                 End If
@@ -832,43 +811,43 @@ Module modWTProtocol
                 End If
                 results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
                 ' One object is reused for every row, with each field set again per row.
-                Dim participantjason As New JSON_Participant
+                Dim participantjson As New JSON_Participant
                 Do Until results.Read = False
                     If Not firstrecord Then datahold = datahold & ","
 
-                    Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar &
-                            "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
-                    Dim orgguid As String = firstvar & "organization" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "organizations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
+                    Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote &
+                            "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
+                    Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
 
                     participant = ""
 
-                    participantjason.licenseNumber = results.Item("GAL")
-                    participantjason.givenName = results.Item("roepnaam")
-                    participantjason.familyName = results.Item("lastname")
-                    participantjason.passportGivenName = results.Item("roepnaam")
-                    participantjason.passportFamilyName = results.Item("lastname")
-                    participantjason.preferredGivenName = results.Item("roepnaam")
-                    participantjason.preferredFamilyName = results.Item("lastname")
-                    participantjason.printName = results.Item("lastname")
-                    participantjason.printInitialName = results.Item("roepnaam")
-                    participantjason.tvName = results.Item("naam_in_toernooi")
-                    participantjason.tvInitialName = Left(UCase(Left(results.Item("roepnaam"), 1)) & "." & Space(1) & results.Item("Lastname"), 12)
-                    participantjason.scoreboardName = results.Item("lastname") & Space(1) & UCase(Left(results.Item("roepnaam"), 1)) & "."
+                    participantjson.licenseNumber = results.Item("GAL")
+                    participantjson.givenName = results.Item("roepnaam")
+                    participantjson.familyName = results.Item("lastname")
+                    participantjson.passportGivenName = results.Item("roepnaam")
+                    participantjson.passportFamilyName = results.Item("lastname")
+                    participantjson.preferredGivenName = results.Item("roepnaam")
+                    participantjson.preferredFamilyName = results.Item("lastname")
+                    participantjson.printName = results.Item("lastname")
+                    participantjson.printInitialName = results.Item("roepnaam")
+                    participantjson.tvName = results.Item("naam_in_toernooi")
+                    participantjson.tvInitialName = Left(UCase(Left(results.Item("roepnaam"), 1)) & "." & Space(1) & results.Item("Lastname"), 12)
+                    participantjson.scoreboardName = results.Item("lastname") & Space(1) & UCase(Left(results.Item("roepnaam"), 1)) & "."
 
                     ' geslacht 0 is male and every other value female. WTProtocol_Events uses the
                     ' same rule.
-                    participantjason.gender = IIf(results.Item("geslacht") = 0, "MALE", "FEMALE")
+                    participantjson.gender = IIf(results.Item("geslacht") = 0, "MALE", "FEMALE")
                     If Not IsDBNull(results.Item("geboortedatum")) Then
-                        participantjason.birthDate = Format(results.Item("geboortedatum"), "yyyy-MM-dd")
+                        participantjson.birthDate = Format(results.Item("geboortedatum"), "yyyy-MM-dd")
                     Else
-                        participantjason.birthDate = "1900-01-01"
+                        participantjson.birthDate = "1900-01-01"
                     End If
-                    participantjason.mainRole = "ATHLETE"
-                    participantjason.country = results.Item("afkorting")
+                    participantjson.mainRole = "ATHLETE"
+                    participantjson.country = results.Item("afkorting")
 
                     ' The "participant" wrapper is kept here, so attributes holds one member named
                     ' "participant".
-                    participant = Replace(jsoncodedata, "|JSONDATA|", Newtonsoft.Json.JsonConvert.SerializeObject(New With {.participant = participantjason}, Formatting.Indented))
+                    participant = Replace(jsoncodedata, "|JSONDATA|", Newtonsoft.Json.JsonConvert.SerializeObject(New With {.participant = participantjson}, Formatting.Indented))
 
                     participant = Replace(participant, "|ID|", IIf(results.Item("GAL").ToString.Length >= 4, results.Item("GAL").ToString, "TP_" & results.Item("startnummer").ToString)) 'strip player_start_nummer
 
@@ -885,7 +864,7 @@ Module modWTProtocol
 
 
                     If Not orgrel = "" Then
-                        participant = Replace(participant, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        participant = Replace(participant, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                     Else
                         participant = Replace(participant, "|RELATIONSHIPS|", "")
                     End If
@@ -919,9 +898,9 @@ Module modWTProtocol
 
                 results = New OleDb.OleDbCommand(sql, cn).ExecuteReader()
 
-                Dim jsoncodedata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "participants" & firstvar & "," & firstvar &
-                        "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
-                Dim orgguid As String = firstvar & "organization" & firstvar & ":{" & firstvar & "data" & firstvar & ":{" & firstvar & "type" & firstvar & ":" & firstvar & "organizations" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}}"
+                Dim jsoncodedata As String = "{" & quote & "type" & quote & ":" & quote & "participants" & quote & "," & quote &
+                        "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA||RELATIONSHIPS||REL1||RELCLOSE|}"
+                Dim orgguid As String = quote & "organization" & quote & ":{" & quote & "data" & quote & ":{" & quote & "type" & quote & ":" & quote & "organizations" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}}"
                 Dim officialjson As New JSON_Participant
                 Do Until results.Read = False
                     participant = ""
@@ -960,7 +939,7 @@ Module modWTProtocol
 
 
                     If Not orgrel = "" Then
-                        participant = Replace(participant, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
+                        participant = Replace(participant, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
                     Else
                         participant = Replace(participant, "|RELATIONSHIPS|", "")
                     End If
@@ -1006,23 +985,17 @@ Module modWTProtocol
                                       Optional noRelations As Boolean = False,
                                       Optional UseAsInclude As Boolean = False) As String
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader
-        Dim orgrel As String = ""
-        Dim compjson As String = ""
-        Dim videospoules As String = ""
+        Dim resource As String = ""
         Dim participant As String = ""
-        Dim videosdref As String = ""
+        Dim medalrel As String = ""
 
         Dim event1 As String = ""
         Dim event1rel As String = ""
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
 
-        Dim firstvar = """"
+        Dim quote = """"
 
         Dim firstrecord As Boolean = True
 
@@ -1047,7 +1020,7 @@ Module modWTProtocol
 
             results = New OleDb.OleDbCommand(sql, cn).ExecuteReader
 
-            Dim dataheadernoresult As String = "{" & firstvar & "data" & firstvar & ":["
+            Dim dataheadernoresult As String = "{" & quote & "data" & quote & ":["
             Dim dataheaderend As String = "]}"
             If nodataheader = False Then event1 = dataheadernoresult
 
@@ -1062,7 +1035,7 @@ Module modWTProtocol
 
                 ' A row without a poule has no geslacht and is skipped, so it gets no comma.
                 If firstrecord = False And Not IsDBNull(results.Item("geslacht")) Then event1 = event1 & ","
-                videospoules = ""
+                resource = ""
                 event1rel = ""
                 'videoref naar wijst naar de medailles - medalWinners
 
@@ -1073,9 +1046,9 @@ Module modWTProtocol
                     '============================================================================================================
                     'Begin Event
                     '============================================================================================================
-                    Dim eventdata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "events" & firstvar & "," & firstvar &
-                        "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," &
-                        firstvar & "attributes" & firstvar & ":|JSONDATA|"
+                    Dim eventdata As String = "{" & quote & "type" & quote & ":" & quote & "events" & quote & "," & quote &
+                        "id" & quote & ":" & quote & "|ID|" & quote & "," &
+                        quote & "attributes" & quote & ":|JSONDATA|"
 
                     ' As an include, the resource is closed after its attributes.
                     If UseAsInclude = True Then
@@ -1084,10 +1057,10 @@ Module modWTProtocol
 
                     ' This template has no |RELATIONSHIPS| token and always starts with the comma
                     ' and key. Its last "}" closes the event resource.
-                    Dim eventrelations As String = "," & firstvar & "Relationships" & firstvar & ":{|REL1||REL2||RELCLOSE|}"
+                    Dim eventrelations As String = "," & quote & "Relationships" & quote & ":{|REL1||REL2||RELCLOSE|}"
 
-                    Dim MedalGuid As String = firstvar & "medalWinners" & firstvar & ":" & dataheadernoresult & "|DATA|" & dataheaderend
-                    Dim MedalData As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "medalwinners" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}"
+                    Dim MedalGuid As String = quote & "medalWinners" & quote & ":" & dataheadernoresult & "|DATA|" & dataheaderend
+                    Dim MedalData As String = "{" & quote & "type" & quote & ":" & quote & "medalwinners" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}"
 
                     Dim event2 As New JSON_Event
 
@@ -1140,37 +1113,36 @@ Module modWTProtocol
                     Dim tmpstr As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.[event] = event2}, Formatting.None)
                     ' Same wrapper-stripping pattern as in WTProtocol_Competitors, so it needs
                     ' Formatting.None.
-                    Dim substr As String = "\{.*?\:(.*})\}"
-                    tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value
+                    tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, "\{.*?\:(.*})\}").Groups(1).Value
 
-                    videospoules = Replace(eventdata, "|JSONDATA|", tmpstr)
-                    videospoules = Replace(videospoules, "|ID|", results.Item("GUID_Poule")) 'strip player_start_nummer
+                    resource = Replace(eventdata, "|JSONDATA|", tmpstr)
+                    resource = Replace(resource, "|ID|", results.Item("GUID_Poule")) 'strip player_start_nummer
 
                     If noRelations = False Then
 
 
-                        videosdref = MedalGuid
-                        videosdref = Replace(videosdref, "|DATA|", MedalData) 'strip player_start_nummer
+                        medalrel = MedalGuid
+                        medalrel = Replace(medalrel, "|DATA|", MedalData) 'strip player_start_nummer
                         ' The medal reference id is the event name, e.g. "Men -58kg".
-                        videosdref = Replace(videosdref, "|ID|", event2.name) 'strip player_start_nummer
+                        medalrel = Replace(medalrel, "|ID|", event2.name) 'strip player_start_nummer
 
 
                         'verwijzingen
                         participant = "" ' nog in te vullen, voorlopig niet van belang
-                        If Not videosdref = "" Or Not participant = "" Then
-                            event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
-                            If Not videosdref = "" Then
-                                event1rel = Replace(event1rel, "|REL1|", videosdref)
+                        If Not medalrel = "" Or Not participant = "" Then
+                            event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
+                            If Not medalrel = "" Then
+                                event1rel = Replace(event1rel, "|REL1|", medalrel)
                             Else
                                 event1rel = Replace(event1rel, "|REL1|", "")
                             End If
                             If Not participant = "" Then
-                                addrelationseparator = IIf(Not videosdref = "", ",", "")
+                                addrelationseparator = IIf(Not medalrel = "", ",", "")
                                 event1rel = Replace(event1rel, "|REL2|", addrelationseparator & participant)
                             Else
                                 event1rel = Replace(event1rel, "|REL2|", "")
                             End If
-                            If Not videosdref = "" Or Not participant = "" Then
+                            If Not medalrel = "" Or Not participant = "" Then
                                 event1rel = Replace(event1rel, "|RELCLOSE|", "}")
                             End If
                         Else
@@ -1180,7 +1152,7 @@ Module modWTProtocol
                             event1rel = Replace(event1rel, "|RELCLOSE|", "")
                         End If
 
-                        event1 = event1 & videospoules
+                        event1 = event1 & resource
                         event1 = event1 & event1rel
 
                     Else
@@ -1188,7 +1160,7 @@ Module modWTProtocol
                         event1rel = Replace(event1rel, "|REL2|", "")
                         event1rel = Replace(event1rel, "|RELATIONSHIPS|", "")
                         event1rel = Replace(event1rel, "|RELCLOSE|", "")
-                        event1 = event1 & videospoules
+                        event1 = event1 & resource
                         event1 = event1 & event1rel
                     End If
 
@@ -1208,12 +1180,10 @@ Module modWTProtocol
                 If Not includes.Count = 0 Then
 
                     ' The data array is closed before "included". dataheaderend at the end closes
-                    ' "included" and the document, so includedclose stays empty.
-                    Dim includedtmp As String = "]," & firstvar & "included" & firstvar & ":["
-                    event1 = event1 & includedtmp
+                    ' "included" and the document.
+                    event1 = event1 & "]," & quote & "included" & quote & ":["
                     Dim fllcnt As Integer = 0
 
-                    Dim teller As Integer = 0
                     ' The same query runs again, so the includes follow the event order.
                     results = New OleDb.OleDbCommand(sql, cn).ExecuteReader
                     Do Until results.Read = False
@@ -1249,8 +1219,6 @@ Module modWTProtocol
                         fllcnt = fllcnt + retrieved
                     Loop
                     results.Close()
-                    Dim includedclose As String = ""
-                    event1 = event1 & includedclose
 
                 End If
 
@@ -1270,42 +1238,35 @@ Module modWTProtocol
                                Optional nodataheader As Boolean = False,
                                Optional norelations As Boolean = False) As String
 
-        Dim dataset As String = ""
         Dim sql As String = ""
         Dim results As OleDb.OleDbDataReader
-        Dim orgrel As String = ""
-        Dim compjson As String = ""
-        Dim videospoules As String = ""
+        Dim resource As String = ""
         Dim participant As String = ""
-        Dim videosdref As String = ""
+        Dim reference As String = ""
 
         Dim event1 As String = ""
         Dim event1rel As String = ""
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
         Dim filtersql As String = ""
-        Dim sortersql As String = ""
 
-        Dim firstvar = """"
+        Dim quote = """"
 
         Dim firstrecord As Boolean = True
 
-        Dim poulstr As String = ""
-        Dim ruscondat As String = ""
+        Dim partijinfo As String = ""
 
-        Dim poul As Integer = 0
+        Dim stage As Integer = 0
 
 
         WTProtocol_MatchConfiguration = ""
         Try
             sql = "Select lft.lftcat,lft.rondes,lft.tijd,lft.pauze,lft.blessure,lft.GDPenabled,lft.tijdGDP,lft.PTG,UsePTG_SFF,lft.rondesfinale,lft.tijdfinale,lft.rondeshalvefinale,lft.tijdhalvefinale,lft.rules,GUID_lftklasserondes,GUID_lftklasserondesHF,GUID_lftklasserondesF  from lftcatklasserondes lft left join leeftijdcategorien lc on lft.lftcat=lc.id where actief=true "
             If Not Addinfo = "" Then
-                ' Addinfo arrives as "<match code>_<guid>", e.g. "B07_G" gives poulstr "B07" and
-                ' Addinfo "G". Without an underscore loc is 0, Substring(0, -1) throws, and the
-                ' catch below handles it.
+                ' Addinfo arrives as "<match code>_<guid>", e.g. "B07_G" gives partijinfo "B07"
+                ' and Addinfo "G". Without an underscore loc is 0, Substring(0, -1) throws, and
+                ' the catch below handles it.
                 Dim loc As Integer = InStr(Addinfo, "_")
-                poulstr = Addinfo.Substring(0, loc - 1)
-                ruscondat = poulstr
+                partijinfo = Addinfo.Substring(0, loc - 1)
                 Addinfo = Addinfo.Substring(loc)
                 ' One GUID may stand for the general, semifinal or final configuration, so all
                 ' three columns are searched.
@@ -1315,7 +1276,7 @@ Module modWTProtocol
             sql = sql & " order by lft.id asc"
             results = New OleDb.OleDbCommand(sql, cn).ExecuteReader
 
-            Dim dataheadernoresult As String = "{" & firstvar & "data" & firstvar & ":["
+            Dim dataheadernoresult As String = "{" & quote & "data" & quote & ":["
             Dim dataheaderend As String = "]}"
             If nodataheader = False Then event1 = dataheadernoresult
             ' The match lookup below always uses the date chosen on the main form.
@@ -1323,23 +1284,23 @@ Module modWTProtocol
             Do Until results.Read = False
                 If firstrecord = False Then event1 = event1 & ","
                 ' The GUID column that matched decides the stage: 1 general, 2 semifinal, 3 final.
-                ' If one GUID sits in several columns, the later check wins. poul is not reset
+                ' If one GUID sits in several columns, the later check wins. stage is not reset
                 ' between rows.
-                If Addinfo = results.Item("GUID_lftklasserondes") Then poul = 1
-                If Addinfo = results.Item("GUID_lftklasserondesHF") Then poul = 2
-                If Addinfo = results.Item("GUID_lftklasserondesF") Then poul = 3
+                If Addinfo = results.Item("GUID_lftklasserondes") Then stage = 1
+                If Addinfo = results.Item("GUID_lftklasserondesHF") Then stage = 2
+                If Addinfo = results.Item("GUID_lftklasserondesF") Then stage = 3
                 'A - Event Level (Individual competition)
-                videospoules = ""
+                resource = ""
                 event1rel = ""
 
                 '============================================================================================================
                 'Begin Event
                 '============================================================================================================
-                Dim eventdata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "match-configurations" & firstvar & "," & firstvar &
-                    "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," &
-                    firstvar & "attributes" & firstvar & ":|JSONDATA|"
+                Dim eventdata As String = "{" & quote & "type" & quote & ":" & quote & "match-configurations" & quote & "," & quote &
+                    "id" & quote & ":" & quote & "|ID|" & quote & "," &
+                    quote & "attributes" & quote & ":|JSONDATA|"
 
-                Dim eventrelations As String = "," & firstvar & "relationships" & firstvar & ":{|REL1||REL2||RELCLOSE|}"
+                Dim eventrelations As String = "," & quote & "relationships" & quote & ":{|REL1||REL2||RELCLOSE|}"
 
                 Dim matchconfig As New JSON_MatchConfiguration
                 'verplichte attributes
@@ -1364,17 +1325,17 @@ Module modWTProtocol
                 End If
 
                 ' rules 0 or empty means CONVENTIONAL; any other value means BESTOF3.
-                Dim usePTG As Integer = IIf(IsDBNull(results.Item("rules")), 0, results.Item("rules"))
+                Dim rules As Integer = IIf(IsDBNull(results.Item("rules")), 0, results.Item("rules"))
 
-                matchconfig.rules = IIf(usePTG = 0, "CONVENTIONAL", "BESTOF3")
+                matchconfig.rules = IIf(rules = 0, "CONVENTIONAL", "BESTOF3")
 
-                If poul = 1 Then
+                If stage = 1 Then
                     matchconfig.rounds = results.Item("rondes")
                     matchconfig.timing.round = maakrondetijd(results.Item("tijd"))
-                ElseIf poul = 2 Then
+                ElseIf stage = 2 Then
                     matchconfig.rounds = results.Item("rondeshalvefinale")
                     matchconfig.timing.round = maakrondetijd(results.Item("tijdhalvefinale"))
-                ElseIf poul = 3 Then
+                ElseIf stage = 3 Then
                     matchconfig.rounds = results.Item("rondesfinale")
                     matchconfig.timing.round = maakrondetijd(results.Item("tijdfinale"))
                 End If
@@ -1384,24 +1345,24 @@ Module modWTProtocol
 
                 'opzoeken max weektDaedo per weightclass en aanpassen thresholds.
                 'aanpassing zonder uitzondering Daedo gen1/2 en KP&P
-                Dim partijcodestr As String = maak_partijcode(poulstr)
+                Dim partijcodestr As String = maak_partijcode(partijinfo)
                 ' Thresholds are read from the weight class of the match whose speeltijd comes
                 ' from the match code in the id.
                 sql = "Select Daedovest,daedohead,daedobody,Daedovest2,daedohead2,daedobody2,KPPVest,KPPBody,KPPHead from ((toernooiindex TI left join poule_indeling PI on TI.dln=PI.pouledln) left join speelklasse SP on SP.speelklasseID=PI.gewichtsklasse) where speeltijd='" & Replace(partijcodestr, "'", "''") & "' " & filtersql
-                Dim DaedorecentPtg As OleDb.OleDbDataReader
+                Dim speelklassedata As OleDb.OleDbDataReader
 
-                DaedorecentPtg = New OleDb.OleDbCommand(sql, cn).ExecuteReader
+                speelklassedata = New OleDb.OleDbCommand(sql, cn).ExecuteReader
 
                 Dim mat As String
-                mat = poulstr
+                mat = partijinfo
                 ' A leading letter becomes a digit by subtracting 16 from its character code: "A"
                 ' (65) gives "1" (49), so "B07" becomes "207". Digits sort below "A" and are kept
                 ' as they are.
                 If mat.Substring(0, 1) >= "A" Then mat = Chr(Asc(mat.Substring(0, 1)) - 16) & mat.Substring(1)
 
                 ' The baan number is the code without its last two characters, or without its last
-                ' four when poulstr holds a ".". Both "207" and "207.1" give baan 2.
-                If InStr(poulstr, ".") = 0 Then
+                ' four when partijinfo holds a ".". Both "207" and "207.1" give baan 2.
+                If InStr(partijinfo, ".") = 0 Then
                     sql = "Select EBP,DaedoGEN from banen where baan=" & CLng(mat.Substring(0, mat.Length - 2))
                 Else
                     sql = "Select EBP,DaedoGEN from banen where baan=" & CLng(mat.Substring(0, mat.Length - 4))
@@ -1417,7 +1378,7 @@ Module modWTProtocol
 
                 ' Each reader is advanced once and its first row is used. A missing row makes the
                 ' Item calls throw into the catch.
-                DaedorecentPtg.Read()
+                speelklassedata.Read()
                 banendata.Read()
                 tkwdata.Read()
 
@@ -1427,33 +1388,33 @@ Module modWTProtocol
                     If banendata.Item("Daedogen") = 1 Then
                         ' Daedo GEN1 needs a body threshold. A missing head threshold falls back
                         ' to 5.
-                        If IsDBNull(DaedorecentPtg.Item("Daedobody")) Then
+                        If IsDBNull(speelklassedata.Item("Daedobody")) Then
                             MsgBox("Invalid Daedo GEN1 configuration in weightclasses. Please check and correct!", MsgBoxStyle.Critical)
                             Return ""
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedobody")) Then
-                            matchconfig.thresholds.body = DaedorecentPtg.Item("Daedobody")
+                        If Not IsDBNull(speelklassedata.Item("Daedobody")) Then
+                            matchconfig.thresholds.body = speelklassedata.Item("Daedobody")
                         Else
                             matchconfig.thresholds.body = 0
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedohead")) Then
-                            matchconfig.thresholds.head = DaedorecentPtg.Item("Daedohead")
+                        If Not IsDBNull(speelklassedata.Item("Daedohead")) Then
+                            matchconfig.thresholds.head = speelklassedata.Item("Daedohead")
                         Else
                             matchconfig.thresholds.head = 5
                         End If
                     ElseIf banendata.Item("DaedoGEN") = 2 Then
                         ' Same rule for GEN2, using the "2" columns.
-                        If IsDBNull(DaedorecentPtg.Item("Daedobody2")) Then
+                        If IsDBNull(speelklassedata.Item("Daedobody2")) Then
                             MsgBox("Invalid Daedo GEN2 configuration in weightclasses. Please check and correct!", MsgBoxStyle.Critical)
                             Return ""
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedobody2")) Then
-                            matchconfig.thresholds.body = DaedorecentPtg.Item("Daedobody2")
+                        If Not IsDBNull(speelklassedata.Item("Daedobody2")) Then
+                            matchconfig.thresholds.body = speelklassedata.Item("Daedobody2")
                         Else
                             matchconfig.thresholds.body = 0
                         End If
-                        If Not IsDBNull(DaedorecentPtg.Item("Daedohead2")) Then
-                            matchconfig.thresholds.head = DaedorecentPtg.Item("Daedohead2")
+                        If Not IsDBNull(speelklassedata.Item("Daedohead2")) Then
+                            matchconfig.thresholds.head = speelklassedata.Item("Daedohead2")
                         Else
                             matchconfig.thresholds.head = 5
                         End If
@@ -1463,17 +1424,17 @@ Module modWTProtocol
                     ' KP&P needs a body threshold, and a missing head threshold falls back to 1.
                     ' For any other EBP value or flag combination, the thresholds keep their
                     ' JSON_MatchConfiguration defaults.
-                    If IsDBNull(DaedorecentPtg.Item("KPPbody")) Then
+                    If IsDBNull(speelklassedata.Item("KPPbody")) Then
                         MsgBox("Invalid KP&P configuration in weightclasses. Please check and correct!", MsgBoxStyle.Critical)
                         Return ""
                     End If
-                    If Not IsDBNull(DaedorecentPtg.Item("KPPbody")) Then
-                        matchconfig.thresholds.body = DaedorecentPtg.Item("KPPbody")
+                    If Not IsDBNull(speelklassedata.Item("KPPbody")) Then
+                        matchconfig.thresholds.body = speelklassedata.Item("KPPbody")
                     Else
                         matchconfig.thresholds.body = 10
                     End If
-                    If Not IsDBNull(DaedorecentPtg.Item("KPPHead")) Then
-                        matchconfig.thresholds.head = DaedorecentPtg.Item("KPPHead")
+                    If Not IsDBNull(speelklassedata.Item("KPPHead")) Then
+                        matchconfig.thresholds.head = speelklassedata.Item("KPPHead")
                     Else
                         matchconfig.thresholds.head = 1
                     End If
@@ -1484,7 +1445,7 @@ Module modWTProtocol
                 matchconfig.videoReplayQuota.away = tkwdata.Item("VRQuota")
                 ' Golden point is only set from the data for conventional rules. Best of three
                 ' always gets it disabled with "00:00".
-                If usePTG = 0 Then
+                If rules = 0 Then
                     matchconfig.goldenPoint.enabled = results.Item("GDPenabled")
                     matchconfig.goldenPoint.time = maakrondetijd(results.Item("tijdGDP"))
                 Else
@@ -1497,10 +1458,10 @@ Module modWTProtocol
                     ' Outside semifinals and finals, maxDifference is PTG, or 0 when empty. For
                     ' semifinals and finals, PTG applies when UsePTG_SFF is 1 or empty; otherwise
                     ' it is 99.
-                    If poul = 1 Then
+                    If stage = 1 Then
                         Dim ptg As Integer = IIf(IsDBNull(results.Item("PTG")), 0, results.Item("PTG"))
                         matchconfig.maxDifference = ptg
-                    ElseIf poul = 2 Or poul = 3 Then
+                    ElseIf stage = 2 Or stage = 3 Then
                         If Not IsDBNull(results.Item("UsePTG_SFF")) Then
                             If results.Item("UsePTG_SFF") = 1 Then
                                 matchconfig.maxDifference = results.Item("PTG")
@@ -1514,9 +1475,9 @@ Module modWTProtocol
                 Else
                     ' Same maxDifference rules as for conventional matches.
                     Dim ptg As Integer = IIf(IsDBNull(results.Item("PTG")), 0, results.Item("PTG"))
-                    If poul = 1 Then
+                    If stage = 1 Then
                         matchconfig.maxDifference = ptg
-                    ElseIf poul = 2 Or poul = 3 Then
+                    ElseIf stage = 2 Or stage = 3 Then
                         If Not IsDBNull(results.Item("UsePTG_SFF")) Then
                             If results.Item("UsePTG_SFF") = 1 Then
                                 matchconfig.maxDifference = results.Item("PTG")
@@ -1529,35 +1490,34 @@ Module modWTProtocol
                     End If
                 End If
                 Dim tmpstr As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.matchConfiguration = matchconfig}, Formatting.None)
-                Dim substr As String = "\{.*?\:(.*})\}"
                 ' The extra "}" closes the match-configuration resource. eventdata leaves it open,
                 ' and the relations string below stays empty.
-                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
+                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, "\{.*?\:(.*})\}").Groups(1).Value & "}"
 
-                videospoules = Replace(eventdata, "|JSONDATA|", tmpstr.ToString)
-                If poul = 1 Then
+                resource = Replace(eventdata, "|JSONDATA|", tmpstr)
+                If stage = 1 Then
                     ' The id is rebuilt in the same "<match code>_<guid>" form the caller used.
-                    videospoules = Replace(videospoules, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
-                ElseIf poul = 2 Then
-                    videospoules = Replace(videospoules, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesHF")) 'strip player_start_nummer
-                ElseIf poul = 3 Then
-                    videospoules = Replace(videospoules, "|ID|", ruscondat & "_" & results.Item("GUID_lftklasserondesF")) 'strip player_start_nummer
+                    resource = Replace(resource, "|ID|", partijinfo & "_" & results.Item("GUID_lftklasserondes")) 'strip player_start_nummer
+                ElseIf stage = 2 Then
+                    resource = Replace(resource, "|ID|", partijinfo & "_" & results.Item("GUID_lftklasserondesHF")) 'strip player_start_nummer
+                ElseIf stage = 3 Then
+                    resource = Replace(resource, "|ID|", partijinfo & "_" & results.Item("GUID_lftklasserondesF")) 'strip player_start_nummer
                 End If
                 'verwijzingen
 
-                videosdref = "" 'voorlopig nog niet invullen
+                reference = "" 'voorlopig nog niet invullen
                 participant = "" 'voorlopig nog niet invullen
 
-                If Not videosdref = "" Or Not participant = "" Then
+                If Not reference = "" Or Not participant = "" Then
 
-                    event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
-                    If Not videosdref = "" Then
-                        event1rel = Replace(event1rel, "|REL1|", videosdref)
+                    event1rel = Replace(eventrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
+                    If Not reference = "" Then
+                        event1rel = Replace(event1rel, "|REL1|", reference)
                     Else
                         event1rel = Replace(event1rel, "|REL1|", "")
                     End If
                     If Not participant = "" Then
-                        addrelationseparator = IIf(Not videosdref = "", ",", "")
+                        addrelationseparator = IIf(Not reference = "", ",", "")
                         event1rel = Replace(event1rel, "|REL2|", addrelationseparator & participant)
                     Else
                         event1rel = Replace(event1rel, "|REL2|", "")
@@ -1565,7 +1525,7 @@ Module modWTProtocol
 
                     'ontbrekende verwijzingen toevoegen aan gegevens
 
-                    If Not videosdref = "" Or Not participant = "" Then
+                    If Not reference = "" Or Not participant = "" Then
                         event1rel = Replace(event1rel, "|RELCLOSE|", "}")
                     End If
                 Else
@@ -1576,12 +1536,12 @@ Module modWTProtocol
 
                 End If
 
-                event1 = event1 & videospoules
+                event1 = event1 & resource
                 event1 = event1 & event1rel
 
                 firstrecord = False
                 ' The three helper readers are opened per row and closed here.
-                DaedorecentPtg.Close()
+                speelklassedata.Close()
                 banendata.Close()
                 tkwdata.Close()
 
@@ -1622,22 +1582,18 @@ Module modWTProtocol
                                    Optional noRelations As Boolean = False) As String
 
 
-        Dim sql As String = ""
+        Dim rel1 As String = ""
         Dim medalw As String = ""
-        Dim refjson As String = ""
-        Dim contesteej As String = ""
-        Dim contestee1rel As String = ""
+        Dim resource As String = ""
+        Dim resourcerel As String = ""
         Dim addrelationseparator As String = ","
-        Dim sorter As String = ""
-        Dim filtersql As String = ""
-        Dim sortersql As String = ""
-        Dim firstvar = """"
+        Dim quote = """"
 
         Dim firstrecord As Boolean = True
 
         WTProtocol_MedalWinners = ""
         Try
-            Dim dataheader As String = "{" & firstvar & "data" & firstvar & ":["
+            Dim dataheader As String = "{" & quote & "data" & quote & ":["
             Dim dataheaderend As String = "]}"
 
 
@@ -1647,17 +1603,17 @@ Module modWTProtocol
             For x As Integer = 1 To 4
 
                 If firstrecord = False Then medalw = medalw & ","
-                contesteej = ""
-                contestee1rel = ""
+                resource = ""
+                resourcerel = ""
 
                 'verplichte attributes
-                Dim eventmatchdata As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "medalWinners" & firstvar & "," & firstvar &
-                    "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "," & firstvar & "attributes" & firstvar & ":|JSONDATA|"
+                Dim eventmatchdata As String = "{" & quote & "type" & quote & ":" & quote & "medalWinners" & quote & "," & quote &
+                    "id" & quote & ":" & quote & "|ID|" & quote & "," & quote & "attributes" & quote & ":|JSONDATA|"
 
-                Dim medalGUID As String = firstvar & "medalWinners" & firstvar & ":" & dataheader & "|DATA|" & dataheaderend
-                Dim medalData As String = "{" & firstvar & "type" & firstvar & ":" & firstvar & "medalwinners" & firstvar & "," & firstvar & "id" & firstvar & ":" & firstvar & "|ID|" & firstvar & "}"
+                Dim medalGUID As String = quote & "medalWinners" & quote & ":" & dataheader & "|DATA|" & dataheaderend
+                Dim medalData As String = "{" & quote & "type" & quote & ":" & quote & "medalwinners" & quote & "," & quote & "id" & quote & ":" & quote & "|ID|" & quote & "}"
 
-                Dim eventinmatchrelations As String = "," & firstvar & "relationships" & firstvar & ":{|REL1||REL2||RELCLOSE|}"
+                Dim eventinmatchrelations As String = "," & quote & "relationships" & quote & ":{|REL1||REL2||RELCLOSE|}"
 
                 Dim medalw1 As New JSON_Medalwinner
                 If x = 1 Then
@@ -1675,52 +1631,51 @@ Module modWTProtocol
                 End If
 
                 Dim tmpstr As String = Newtonsoft.Json.JsonConvert.SerializeObject(New With {.medalWinner = medalw1}, Formatting.None)
-                Dim substr As String = "\{.*?\:(.*})\}"
                 ' The extra "}" closes the medal winner resource, as the relations string below
                 ' stays empty.
-                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, substr).Groups(1).Value & "}"
-                contesteej = Replace(eventmatchdata, "|JSONDATA|", tmpstr)
+                tmpstr = Text.RegularExpressions.Regex.Match(tmpstr, "\{.*?\:(.*})\}").Groups(1).Value & "}"
+                resource = Replace(eventmatchdata, "|JSONDATA|", tmpstr)
                 ' Ids are Addinfo plus the medal type, e.g. "Men -58kg_GOLD".
-                contesteej = Replace(contesteej, "|ID|", Addinfo & "_" & medalw1.medalType) 'strip player_start_nummer
+                resource = Replace(resource, "|ID|", Addinfo & "_" & medalw1.medalType) 'strip player_start_nummer
 
                 If noRelations = False Then
-                    sql = ""
-                    Dim sql2 As String = ""
+                    rel1 = ""
+                    Dim rel2 As String = ""
 
-                    If Not sql = "" Or Not sql2 = "" Then
+                    If Not rel1 = "" Or Not rel2 = "" Then
                         'need at least 1
-                        contestee1rel = Replace(eventinmatchrelations, "|RELATIONSHIPS|", "," & firstvar & "relationships" & firstvar & ":{")
-                        If Not sql = "" Then
-                            contestee1rel = Replace(contestee1rel, "|REL1|", sql)
+                        resourcerel = Replace(eventinmatchrelations, "|RELATIONSHIPS|", "," & quote & "relationships" & quote & ":{")
+                        If Not rel1 = "" Then
+                            resourcerel = Replace(resourcerel, "|REL1|", rel1)
                         Else
-                            contestee1rel = Replace(contestee1rel, "|REL1|", "")
+                            resourcerel = Replace(resourcerel, "|REL1|", "")
                         End If
 
-                        If Not sql2 = "" Then
-                            addrelationseparator = IIf(Not sql = "", ",", "")
-                            contestee1rel = Replace(contestee1rel, "|REL2|", addrelationseparator & sql2)
+                        If Not rel2 = "" Then
+                            addrelationseparator = IIf(Not rel1 = "", ",", "")
+                            resourcerel = Replace(resourcerel, "|REL2|", addrelationseparator & rel2)
                         Else
-                            contestee1rel = Replace(contestee1rel, "|REL2|", "")
+                            resourcerel = Replace(resourcerel, "|REL2|", "")
                         End If
-                        If Not sql = "" Or Not sql2 = "" Then
-                            contestee1rel = Replace(contestee1rel, "|RELCLOSE|", "}")
+                        If Not rel1 = "" Or Not rel2 = "" Then
+                            resourcerel = Replace(resourcerel, "|RELCLOSE|", "}")
                         End If
                     Else
-                        contestee1rel = Replace(contestee1rel, "|REL1|", "")
-                        contestee1rel = Replace(contestee1rel, "|REL2|", "")
-                        contestee1rel = Replace(contestee1rel, "|RELATIONSHIPS|", "")
-                        contestee1rel = Replace(contestee1rel, "|RELCLOSE|", "")
+                        resourcerel = Replace(resourcerel, "|REL1|", "")
+                        resourcerel = Replace(resourcerel, "|REL2|", "")
+                        resourcerel = Replace(resourcerel, "|RELATIONSHIPS|", "")
+                        resourcerel = Replace(resourcerel, "|RELCLOSE|", "")
 
                     End If
                 Else
-                    contestee1rel = Replace(contestee1rel, "|REL1|", "")
-                    contestee1rel = Replace(contestee1rel, "|REL2|", "")
-                    contestee1rel = Replace(contestee1rel, "|RELATIONSHIPS|", "")
-                    contestee1rel = Replace(contestee1rel, "|RELCLOSE|", "")
+                    resourcerel = Replace(resourcerel, "|REL1|", "")
+                    resourcerel = Replace(resourcerel, "|REL2|", "")
+                    resourcerel = Replace(resourcerel, "|RELATIONSHIPS|", "")
+                    resourcerel = Replace(resourcerel, "|RELCLOSE|", "")
 
                 End If
-                medalw = medalw & contesteej
-                medalw = medalw & contestee1rel
+                medalw = medalw & resource
+                medalw = medalw & resourcerel
 
                 firstrecord = False
             Next
@@ -1742,10 +1697,9 @@ Module modWTProtocol
     Public Function maakProtocoldatumtijd(datum As DateTime, tijd As String) As String
         'nieuwe aanpak, voorbeeld: 1970-01-01-T09:00:00+02:00
         maakProtocoldatumtijd = ""
-        Dim dats As DateTime = datum
-        Dim dday As Integer = dats.Day
-        Dim dmonth As Integer = dats.Month
-        Dim dyear As Integer = dats.Year
+        Dim dday As Integer = datum.Day
+        Dim dmonth As Integer = datum.Month
+        Dim dyear As Integer = datum.Year
         ' tijd must hold hours in characters 1-2 and minutes in 4-5: "09:30" gives 9 and 30. A
         ' shorter string throws, and there is no Try here.
         Dim dhr As Integer = Left(tijd, 2)
