@@ -7,8 +7,9 @@ Module modGetOrganization
 
     ''' <summary>
     ''' OLE DB binds parameters by position and ignores the "?" name, so values must come in the
-    ''' same order as the placeholders in qry. The reader runs on the shared connection cn, and
-    ''' callers close it when done.
+    ''' same order as the placeholders in qry. The reader runs on the shared connection cn, and only
+    ''' one reader can be open on it at a time, so callers must close each reader before opening the
+    ''' next.
     ''' </summary>
     Private Function OpenReader(qry As String, ParamArray values() As Object) As OleDbDataReader
         Dim cmd As New OleDbCommand(qry, cn)
@@ -71,7 +72,8 @@ Module modGetOrganization
                     left join landen LA on LA.landcode=VE.landcode where startnummer=?", If(IsNumeric(Mid(Addinfo, 5)), CLng(Mid(Addinfo, 5)), 0))
                 'try to retrieve event using galnummer
                 If Not rd.HasRows Then
-                    ' Each reader is closed before the next lookup.
+                    ' Each reader is closed before the next lookup because the connection allows
+                    ' only one open reader.
                     rd.Close()
                     rd = OpenReader("Select VE.verenigingsnummer,VE.naam as vNaam,afkorting from (toernooideelnemers TD
                     left join verenigingen VE on VE.verenigingsnummer=TD.verenigingsnummer) 
